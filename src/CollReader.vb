@@ -22,11 +22,11 @@ Public Class CollReader
         cmbViewTextureSet.Items.Clear()
         For Each asset As PylAsset In curFile.Assets
             Select Case asset.Type
-                Case PylAsset.AssetType.CHM_MESH
+                Case PylAsset.AssetType.CHMMesh
                     cmbViewMesh.Items.Add(asset.Name)
-                Case PylAsset.AssetType.CHS_ANIMATION
+                Case PylAsset.AssetType.CHSAnimation
                     cmbViewAnimation.Items.Add(asset.Name)
-                Case PylAsset.AssetType.CHT_TEXTURESET
+                Case PylAsset.AssetType.CHTTextureSet
                     cmbViewTextureSet.Items.Add(asset.Name)
             End Select
         Next
@@ -61,19 +61,19 @@ Public Class CollReader
                 ' example one containing ..\ or a rooted path) is skipped and not written.
                 If Not IsInsideFolder(outDir, outFile) Then Continue For
                 Select Case Asset.Type
-                    Case PylAsset.AssetType.CHT_TEXTURE
+                    Case PylAsset.AssetType.Bitmap
                         ' The extension is appended to the full asset name, so A.CHT is saved as
                         ' A.CHT.PNG.
                         Asset.ToBitmap.Save(outFile & ".PNG")
-                    Case PylAsset.AssetType.PIC_TEXTURE
+                    Case PylAsset.AssetType.PICBitmap
                         Asset.ToPICBitmap.Save(outFile & ".PNG")
-                    Case PylAsset.AssetType.CHT_TEXTURESET
+                    Case PylAsset.AssetType.CHTTextureSet
                         ' A texture set becomes a folder named after the asset, holding one PNG
                         ' per texture, each checked to stay inside that folder.
-                        Dim header As String = outDir & "\" & Asset.Name
+                        Dim header As String = IO.Path.Combine(outDir, Asset.Name)
                         IO.Directory.CreateDirectory(header)
                         For Each CHTTexture As CHTTexture In Asset.ToCHTTextureSet()
-                            Dim texFile As String = header & "\" & CHTTexture.Name & ".png"
+                            Dim texFile As String = IO.Path.Combine(header, CHTTexture.Name & ".png")
                             If IsInsideFolder(header, texFile) Then
                                 CHTTexture.Bitmap.Save(texFile)
                             End If
@@ -101,11 +101,17 @@ Public Class CollReader
             ' also the asset index.
             Dim Asset As PylAsset = curFile.Assets(lvAssets.SelectedIndices(0))
             Select Case Asset.Type
-                Case PylAsset.AssetType.CHT_TEXTURE
+                Case PylAsset.AssetType.Bitmap
                     pbTextureView.Image = Asset.ToBitmap()
-                Case PylAsset.AssetType.PIC_TEXTURE
+                Case PylAsset.AssetType.PICBitmap
                     pbTextureView.Image = Asset.ToPICBitmap()
-                Case PylAsset.AssetType.CHM_MESH
+                Case PylAsset.AssetType.CHSAnimation
+                    If Control.ModifierKeys = Keys.Shift Then CHSNumbersView.OpenFor(Asset.ToCHSAnimation) Else CHSViewer.OpenFor(Asset.ToCHSAnimation)
+                Case PylAsset.AssetType.CHMMesh
+                    If Control.ModifierKeys = Keys.Shift Then
+                        CHMViewer.OpenFor(Asset.ToCHMMesh)
+                        Exit Select
+                    End If
                     ' The animation and texture set are found by swapping the mesh's extension,
                     ' e.g. HERO.CHM pairs with HERO.CHS and HERO.CHT. With duplicate names, Find
                     ' returns the first match.

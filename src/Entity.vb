@@ -64,10 +64,10 @@ Friend Class Entity
             Throw New InvalidDataException
         End If
 
-        ' The header must end in CRLF. With LF-only endings i is -1, and Substring throws
-        ' ArgumentOutOfRangeException.
-        Dim i = s.IndexOf(vbCrLf)
-        Dim str = s.Substring(2, i - 2)
+        ' The header ends at the first line break, CRLF or LF; a CR before the LF is not part of
+        ' the type name.
+        Dim i = s.IndexOf(vbLf)
+        Dim str = s.Substring(2, i - 2).TrimEnd(vbCr)
         Select Case str.ToUpper(Globalization.CultureInfo.InvariantCulture)
             Case "BULB"
                 Return New Bulb(s)

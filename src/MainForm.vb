@@ -22,7 +22,9 @@ Public Class MainForm
             Using bw As New IO.BinaryReader(New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read))
                 If bw.ReadUInt32 = 77 Then bdd = True
             End Using
-            If bdd Then
+            If bdd And Control.ModifierKeys = Keys.Shift Then
+                MapAnalyzer.OpenFor(file)
+            ElseIf bdd Then
                 MapView3D.OpenFor(file)
             Else
                 CollReader.OpenFor(file)

@@ -188,7 +188,7 @@ Public Class MapAnalyzer
                 ' Alpha is twice the polygon count, capped at 255, so 40 polygons give 80 and 128
                 ' or more draw fully opaque.
                 br.Color = Color.FromArgb(Math.Min(255, tCell.NumPolys * 2), 0, 0, 255)
-                e.Graphics.FillRectangle(br, tCell.CellX / curFile.NumCellsX * pPolycount.Width, tCell.CellZ / curFile.NumCellsZ * pPolycount.Height, pPolycount.Width / curFile.NumCellsX, pPolycount.Height / curFile.NumCellsZ)
+                e.Graphics.FillRectangle(br, CSng(tCell.CellX / curFile.NumCellsX * pPolycount.Width), CSng(tCell.CellZ / curFile.NumCellsZ * pPolycount.Height), CSng(pPolycount.Width / curFile.NumCellsX), CSng(pPolycount.Height / curFile.NumCellsZ))
                 ' The count is drawn an eighth of a cell in from the cell's top-left corner.
                 e.Graphics.DrawString(tCell.NumPolys, Font, Brushes.Black, (tCell.CellX + 0.125) / curFile.NumCellsX * pPolycount.Width, (tCell.CellZ + 0.125) / curFile.NumCellsZ * pPolycount.Height)
             End If

@@ -12,7 +12,7 @@ Public Class MapGLViewControl
     End Structure
 
     ' Texture handles for all level textures
-    Friend Textures As Dictionary(Of Integer, TextureInfo)
+    Friend Textures As New Dictionary(Of Integer, TextureInfo)
 
     ' Display list handles for the level geometry
     Private LevelGeometryDisplayList As UInt32
@@ -328,52 +328,52 @@ Public Class MapGLViewControl
         For Each ent As Entity In Me.myForm.myEntities.t
             ' Entity types not listed keep whatever color was set last.
             Select Case ent.Type
-                Case Entity.EType.Squirrel
+                Case Entity.EType.Sope
                     GL.glColor3f(0.5F, 0.25F, 0.0F)
                     Exit Select
-                Case Entity.EType.Marker
+                Case Entity.EType.LevelManager
                     GL.glColor3f(1.0F, 1.0F, 0.0F)
                     Exit Select
                 Case Entity.EType.Zone
                     GL.glColor3f(1.0F, 0.0F, 1.0F)
                     Exit Select
-                Case Entity.EType.ForceField
+                Case Entity.EType.LEVEL_MUSIC_SOURCE
                     GL.glColor3f(1.0F, 0.5F, 1.0F)
                     Exit Select
-                Case Entity.EType.Collider
+                Case Entity.EType.LEVEL_SPEECH_SOURCE
                     GL.glColor3f(0.0F, 0.0F, 1.0F)
                     Exit Select
-                Case Entity.EType.MeshObject
+                Case Entity.EType.LEVEL_TIMER
                     GL.glColor3f(0.5F, 0.5F, 1.0F)
                     Exit Select
-                Case Entity.EType.Entity
+                Case Entity.EType.Door
                     GL.glColor3f(1.0F, 1.0F, 1.0F)
                     Exit Select
-                Case Entity.EType.Light
+                Case Entity.EType.Bulb
                     GL.glColor3f(0.75F, 0.75F, 0.75F)
                     Exit Select
-                Case Entity.EType.Team
+                Case Entity.EType.Trash
                     GL.glColor3f(0.0F, 1.0F, 1.0F)
                     Exit Select
-                Case Entity.EType.PilotInfo
+                Case Entity.EType.Switch
                     GL.glColor3f(0.972549F, 0.7882353F, 0.654902F)
                     Exit Select
-                Case Entity.EType.Path
+                Case Entity.EType.QILF
                     GL.glColor3f(0.0F, 0.5F, 0.0F)
                     Exit Select
-                Case Entity.EType.Fence
+                Case Entity.EType.Elevator
                     GL.glColor3f(0.0F, 0.0F, 0.0F)
                     Exit Select
-                Case Entity.EType.Camera
+                Case Entity.EType.Scene
                     GL.glColor3f(0.5F, 0.75F, 1.0F)
                     Exit Select
-                Case Entity.EType.Object
+                Case Entity.EType.Steam
                     GL.glColor3f(0.0F, 1.0F, 0.0F)
                     Exit Select
-                Case Entity.EType.FormationSpec
+                Case Entity.EType.Part
                     GL.glColor3f(0.5F, 0.5F, 0.0F)
                     Exit Select
-                Case Entity.EType.Checkpoint
+                Case Entity.EType.Rod
                     GL.glColor3f(0.0F, 1.0F, 0.5F)
                     Exit Select
             End Select

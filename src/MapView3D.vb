@@ -97,7 +97,9 @@ Public Class MapView3D
         Me.PrevMouseX += newPos.X - mPos.X
         Me.PrevMouseY += newPos.Y - mPos.Y
 
-        Me.SetMousePosition(newPos)
+        ' Mono reports a move even for a warp to the same point, which would call this again at
+        ' once.
+        If newPos <> mPos Then Me.SetMousePosition(newPos)
     End Sub
 
     Public Sub SetMousePosition(ByVal pos As Point)
@@ -339,7 +341,7 @@ Public Class MapView3D
 
             'Output directory is named after the map file's directory and placed in the user's selected directory.
             Dim dirName As String = IO.Directory.GetParent(Me.myMapPath).Name
-            Dim dir As String = Me.ExportDlg.SelectedPath & "\" & dirName
+            Dim dir As String = IO.Path.Combine(Me.ExportDlg.SelectedPath, dirName)
 
             IO.Directory.CreateDirectory(dir)
             'Export textures
@@ -347,7 +349,7 @@ Public Class MapView3D
                 Dim tex As MapGLViewControl.TextureInfo = kvp.Value
                 ' Files are named by texture id, which is the material name used by plain textured
                 ' faces.
-                tex.Bitmap.Save(dir & "\" & kvp.Key & ".PNG")
+                tex.Bitmap.Save(IO.Path.Combine(dir, kvp.Key & ".PNG"))
             Next
 
             'Export alpha-textures
@@ -355,7 +357,7 @@ Public Class MapView3D
                 If s.Texture <> -1 And s.AlphaTexture <> -1 Then
                     ' This name must match the "usemtl" names in the OBJ files and the Skin names
                     ' in the T3D.
-                    Dim combName As String = dir & "\" & "Alpha_" & CInt(s.Texture) & "_" & CInt(s.AlphaTexture) & ".PNG"
+                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & CInt(s.Texture) & "_" & CInt(s.AlphaTexture) & ".PNG")
                     ' A combination already on disk is not written again, so surfaces sharing a
                     ' texture pair produce one file.
                     If IO.File.Exists(combName) = False Then
@@ -366,7 +368,7 @@ Public Class MapView3D
 
                 'Combine its "Broken wall" variant
                 If s.BrokenTexture <> -1 And s.BrokenAlphaTexture <> -1 Then
-                    Dim combName As String = dir & "\" & "Alpha_" & CInt(s.BrokenTexture) & "_" & CInt(s.BrokenAlphaTexture) & ".PNG"
+                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & CInt(s.BrokenTexture) & "_" & CInt(s.BrokenAlphaTexture) & ".PNG")
                     If IO.File.Exists(combName) = False Then
                         CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.BrokenTexture)).Bitmap, Me.myGLView.Textures(CInt(s.BrokenAlphaTexture)).Bitmap).Save(combName)
                     End If
@@ -384,8 +386,8 @@ Public Class MapView3D
             Next
 
             'Export level geometry
-            ExportLevelGeometryOBJ(dir & "\MAP.OBJ", Me.cbIncludeUntexturedPolys.Checked)
-            ExportT3D(dir & "\MAP.T3D")
+            ExportLevelGeometryOBJ(IO.Path.Combine(dir, "MAP.OBJ"), Me.cbIncludeUntexturedPolys.Checked)
+            ExportT3D(IO.Path.Combine(dir, "MAP.T3D"))
             Me.Cursor = Cursors.Default
             MessageBox.Show(My.Resources.UnrealImportNotes)
         End If
@@ -618,7 +620,7 @@ Public Class MapView3D
             Dim iEnt As Integer = 0
             For Each ent As Entity In myEntities.t
                 Select Case ent.Type
-                    Case Entity.EType.PlayerPositionAndRotation
+                    Case Entity.EType.Sope
                         w.WriteLine(vbTab & "Begin Actor Class=PlayerStart Name=PlayerStart0")
                         w.WriteLine(vbTab & vbTab & "Location=" & (ToUnreal(ent.Location) + New Vector(0.0F, 0.0F, 32.0F)).ToUnrealString)
                         w.WriteLine(vbTab & "End Actor")
@@ -656,7 +658,7 @@ Public Class MapView3D
                         w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
                         w.WriteLine(vbTab & "End Actor")
 
-                    Case Entity.EType.Smoke
+                    Case Entity.EType.Steam
                         w.WriteLine(vbTab & "Begin Actor Class=SmokeHose Name=SmokeHose0")
                         w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
                         ' iEnt counts every entity, not only smoke, so each Event/Tag pair is
@@ -670,7 +672,7 @@ Public Class MapView3D
                         w.WriteLine(vbTab & vbTab & "Tag=Steam" & iEnt)
                         w.WriteLine(vbTab & "End Actor")
 
-                    Case Entity.EType.Emitter
+                    Case Entity.EType.Part
                         w.WriteLine(My.Resources.T3DEmitterBegin)
                         w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
                         w.WriteLine(My.Resources.T3DEmitterEnd)

@@ -27,7 +27,7 @@ Public Class MeshGLViewControl
 
     Friend myForm As MeshView3D
 
-    Friend Textures As Dictionary(Of CHTTexture, OpenGLTexture2D)
+    Friend Textures As New Dictionary(Of CHTTexture, OpenGLTexture2D)
 
     Friend CameraPosition As Vector
     Friend CameraRotationH As Single

@@ -107,7 +107,8 @@ Public Class MeshView3D
     End If
     PrevMouseX += npos.X - mpos.X
     PrevMouseY += npos.Y - mpos.Y
-    SetMousePosition(npos)
+    ' Mono reports a move even for a warp to the same point, which would call this again at once.
+    If npos <> mpos Then SetMousePosition(npos)
   End Sub
 
   ''' <summary>
@@ -283,10 +284,10 @@ Public Class MeshView3D
   Private Sub btnExportEntireMesh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExportEntireMesh.Click
     If ExportEntirelyDlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
     ' All output goes into a subdirectory named after the mesh.
-    Dim basepath As String = ExportEntirelyDlg.SelectedPath & "\" & MyName
+    Dim basepath As String = IO.Path.Combine(ExportEntirelyDlg.SelectedPath, MyName)
     IO.Directory.CreateDirectory(basepath)
     For Each tex As CHTTexture In MyTextures
-      tex.Bitmap.Save(basepath & "\" & tex.Name & ".png")
+      tex.Bitmap.Save(IO.Path.Combine(basepath, tex.Name & ".png"))
     Next
 
     Dim IncludeUntextured As Boolean = cmbIncludeUntexturedPolys.Checked
@@ -385,6 +386,71 @@ Public Class MeshView3D
         Next
       End With
     End Using
+  End Sub
+
+  Private Sub btnExportUnreal3d_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    If ExportUnrealDlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+    ExportUnreal3d(ExportUnrealDlg.SelectedPath, MyName, MyMesh, MyAnim, MyTextures, cmbIncludeUntexturedPolys.Checked)
+  End Sub
+
+  ''' <summary>
+  ''' Writes the textures as PNG and the mesh as an Unreal vertex-animated model (name_d.3d with
+  ''' the triangles, name_a.3d with every frame's vertices), placed as ExportOBJFrame places them.
+  ''' </summary>
+  Private Shared Sub ExportUnreal3d(ByVal folder As String, ByVal name As String, ByVal mesh As CHMMesh, ByVal animation As CHSAnimation, ByVal textures As List(Of CHTTexture), ByVal includeUntextured As Boolean)
+    For Each tex As CHTTexture In textures
+      tex.Bitmap.Save(IO.Path.Combine(folder, tex.Name & ".png"))
+    Next
+
+    ' As in OpenFor, bone 0 decides how many frames there are.
+    Dim numFrames As Integer = animation.Bones(0).Frames.Count
+    Dim mbones As New List(Of CHMBone)
+    Dim numVerts As Integer = 0
+    For Each bone As CHSBone In animation.Bones
+      Dim mbone As CHMBone = mesh.Bones.Find(Function(x) x.Name = bone.Name)
+      mbones.Add(mbone)
+      numVerts += mbone.Vertices.Count
+    Next
+
+    Dim model As New UnModel.Model
+    model.AllocVerts(numFrames, numVerts)
+    ' Vertex numbers count on from the vertices of the bones before.
+    Dim v As Integer = 0
+    For iBone As Integer = 0 To animation.Bones.Count - 1
+      Dim mbone As CHMBone = mbones(iBone)
+      For iFrame As Integer = 0 To numFrames - 1
+        Dim frame As CHSFrame = animation.Bones(iBone).Frames(iFrame)
+        For i As Integer = 0 To mbone.Vertices.Count - 1
+          Dim pos As Vector = frame.Matrix.ApplyTo(mbone.Vertices(i).Position) + frame.Position
+          model.SetVert(iFrame, v + i, New Vector(-pos.X, pos.Y, pos.Z))
+        Next
+      Next
+
+      For Each ply As CHMPoly In mbone.Polys
+        Dim texName As String = mbone.Textures(ply.iTexture)
+        If texName = "" And Not includeUntextured Then Continue For
+        Dim itex As Integer = textures.FindIndex(Function(x) x.Name = texName)
+        Dim uScale As Single = 1 / 256
+        Dim vScale As Single = 1 / 256
+        If itex <> -1 Then
+          uScale = 1 / textures(itex).Bitmap.Width / 256
+          vScale = 1 / textures(itex).Bitmap.Height / 256
+        End If
+        Dim tri As UnModel.Triangle
+        tri.Vert1 = v + ply.iVert1
+        tri.Vert2 = v + ply.iVert2
+        tri.Vert3 = v + ply.iVert3
+        tri.UV1 = New UnModel.UV(CramUV(ply.U1 * uScale), CramUV(1 - ply.V1 * vScale))
+        tri.UV2 = New UnModel.UV(CramUV(ply.U2 * uScale), CramUV(1 - ply.V2 * vScale))
+        tri.UV3 = New UnModel.UV(CramUV(ply.U3 * uScale), CramUV(1 - ply.V3 * vScale))
+        ' A polygon whose texture is not in the set uses the first one.
+        tri.TextureNum = Math.Max(itex, 0)
+        model.PolyList.Add(tri)
+      Next
+      v += mbone.Vertices.Count
+    Next
+
+    model.Save(IO.Path.Combine(folder, name & "_d.3d"), IO.Path.Combine(folder, name & "_a.3d"))
   End Sub
 
   Private Shared Function CramUV(ByVal a As Single) As Single
