@@ -194,6 +194,9 @@ Module TestData
             "16 17 18 19 20 21" & vbLf & "1" & vbLf & "box " & box & vbLf & "24 0.00 0.00 0.00"
     End Function
 
+    ''' <summary>How many message boxes and folder dialogs WithForm has answered.</summary>
+    Public Answered As Integer
+
     ''' <summary>
     ''' Runs open, which shows a modal form, and calls work once a visible form of type T is open,
     ''' then closes it. Meanwhile each message box and folder dialog of Windows Forms is answered
@@ -218,7 +221,7 @@ Module TestData
             AddHandler answerer.Tick, Sub()
                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Assembly Is GetType(Form).Assembly).ToList()
                                               Dim ok As Button = AllControls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Text = "OK")
-                                              If ok IsNot Nothing Then ok.PerformClick()
+                                              If ok IsNot Nothing Then ok.PerformClick() : Answered += 1
                                           Next
                                       End Sub
             worker.Start()
