@@ -127,13 +127,14 @@ Module TestData
 
     ''' <summary>
     ''' A level file (first Int32 77) with the given vertices, surfaces and polygons (each a
-    ''' surface index and its vertex numbers), one plane, one cell index and one cell.
+    ''' surface index and its vertex numbers), one plane, one cell index and one cell of a grid 2 cells
+    ''' wide.
     ''' </summary>
     Function Level(ByVal verts As Short(), ByVal surfaces As TestSurface(), ByVal polys As Integer()()) As Byte()
         Dim numIndices As Integer = 0
         For Each p In polys : numIndices += p.Length - 1 : Next
         Return Bytes(Sub(w)
-                         For Each n In {77, verts.Length \ 3, surfaces.Length, 2, polys.Length, numIndices, 0, 0, 0, 0, 1, 1, 1, 1, 1, 1, 1}
+                         For Each n In {77, verts.Length \ 3, surfaces.Length, 2, polys.Length, numIndices, 0, 0, 0, 0, 1, 1, 1, 1, 2, 1, 1}
                              w.Write(n)
                          Next
                          w.Write(New Byte(15) {})

@@ -1,0 +1,78 @@
+Public Class ScreenTests
+    Private Shared Function Texts(ByVal item As ListViewItem) As String()
+        Return item.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray()
+    End Function
+
+    Private Shared Function Anim() As CHSAnimation
+        Dim chs As New PylAsset With {.Name = "A.CHS", .Data = Animation(3, Tuple.Create("ROOT", New Single() {0, 0, 0, 1, 2, 3, 4, 5, 6}, False),
+                                                                          Tuple.Create("ARM", New Single() {0, 0, 0, 0, 0, 0, 0, 0, 0}, True))}
+        Return chs.ToCHSAnimation()
+    End Function
+
+    <Fact>
+    Sub MapAnalyzerListsTheLevel()
+        Dim file As String = Path.Combine(TempDir(), "LEVEL.DAT")
+        IO.File.WriteAllBytes(file, MapFileTests.SmallLevel())
+        Dim analyzer As New MapAnalyzer
+        WithForm(Of MapAnalyzer)(Sub() analyzer.OpenFor(file),
+            Sub(f)
+                Assert.Equal(2, f.lvSurfaces.Items.Count)
+                Assert.Equal({"32", "128", "64"}, Texts(f.lvSurfaces.Items(1)).Take(3))
+                Assert.Equal({"3", "3", "0"}, Texts(f.lvPolygons.Items(1)))
+                Assert.Equal({New Vector(0, 1, 0).ToString(), "2"}, Texts(f.lvPlanes.Items(0)))
+                Assert.Equal({"0", "0", "0", "0", "2", "2"}, Texts(f.lvCells.Items(0)))
+                Assert.Contains("   NumSurfaces: 2" & vbCrLf & "  min_numVerts: 3" & vbCrLf & "  max_numVerts: 3" & vbCrLf & "max_iVertIndices: 3", f.labSanityCheck.Text)
+                Assert.Contains("         max_e: 3" & vbCrLf & "          NumA: 4", f.labSanityCheck.Text)
+                ' Cell (0, 0, 0) lists both polygons' vertices, a blank row after each; (1, 0, 0) is empty.
+                f.nuCellX.Value = 1
+                Assert.Equal(0, f.lvCellVerts.Items.Count)
+                f.nuCellX.Value = 0
+                Assert.Equal({"0", "100", "100", " ", "0", "100", "0", " "}, f.lvCellVerts.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Sub AnimationNumbersShowEachFrame()
+        Dim view As New CHSNumbersView
+        WithForm(Of CHSNumbersView)(Sub() view.OpenFor(Anim()),
+            Sub(f)
+                Assert.Equal({"ROOT", "ARM"}, f.cmbBone.Items.Cast(Of String))
+                Assert.Equal(3, f.lvNumbers.Items.Count)
+                Assert.Equal({"2", "4", "5", "6", "1", "0", "0"}, Texts(f.lvNumbers.Items(2)).Take(7))
+                f.cmbBone.SelectedIndex = 1
+                Assert.Equal({"0", "0", "-1"}, Texts(f.lvNumbers.Items(0)).Skip(4).Take(3))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Sub FlatMeshViewerListsBonesAndTextures()
+        Dim b0 As New TestBone With {.Name = "BODY"}
+        b0.Verts.Add(New Vector(0, 0, 0))
+        b0.Textures.AddRange({"SKIN", ""})
+        Dim b1 As New TestBone With {.Name = "HEAD"}
+        b1.Textures.Add("FACE")
+        Dim chm As New PylAsset With {.Name = "A.CHM", .Data = Mesh(b0, b1)}
+        Dim view As New CHMViewer
+        WithForm(Of CHMViewer)(Sub() view.OpenFor(chm.ToCHMMesh()),
+            Sub(f)
+                Assert.Equal({"BODY", "HEAD"}, f.cmbBone.Items.Cast(Of String))
+                Assert.Equal("Textures:" & vbNewLine & """SKIN""" & vbNewLine & """""" & vbNewLine, f.labTextures.Text)
+                f.cmbBone.SelectedIndex = 1
+                Assert.Equal("Textures:" & vbNewLine & """FACE""" & vbNewLine, f.labTextures.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Sub SelectedAnimationOpensTheAnimationViewer()
+        Dim file As String = Path.Combine(TempDir(), "ARCH.DAT")
+        Dim chs As New PylAsset With {.Name = "A.CHS", .Data = Animation(3, Tuple.Create("ROOT", New Single() {0, 0, 0, 1, 2, 3, 4, 5, 6}, False))}
+        WriteColl(file, Asset("NOTE.TXT", {1}), Asset("A.CHS", chs.Data))
+        Dim reader As New CollReader
+        WithForm(Of CollReader)(Sub() reader.OpenFor(file),
+            Sub(r)
+                Assert.Equal({"A.CHS"}, r.cmbViewAnimation.Items.Cast(Of String))
+                WithForm(Of CHSViewer)(Sub() r.lvAssets.Items(1).Selected = True,
+                    Sub(f) Assert.Equal(2, f.trbFrame.Maximum))
+            End Sub)
+    End Sub
+End Class
