@@ -125,7 +125,7 @@ Public Class MapViewTests
         Dim view As New MapView3D
         WithForm(Of MapView3D)(Sub() view.OpenFor(file),
             Sub(v)
-                Dim entities As Entities = DirectCast(Member(v, "myEntities"), Entities)
+                Dim entities As Entities = v.myEntities
                 Dim doorGroup As TreeNode = v.tvEntities.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Door (1)")
                 v.tvEntities.SelectedNode = doorGroup.Nodes(0)
                 Assert.StartsWith("; Door" & Environment.NewLine, v.tbEntity.Text)

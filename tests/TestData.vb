@@ -237,15 +237,10 @@ Module TestData
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) AllControls(x).Concat({x}))
     End Function
 
-    ''' <summary>A private member of the form, as its own handlers reach it.</summary>
+    ''' <summary>A private property of an object, or the result of its private method.</summary>
     Function Member(ByVal obj As Object, ByVal name As String, ByVal ParamArray args As Object()) As Object
-        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        Dim t As Type = If(TypeOf obj Is Type, DirectCast(obj, Type), obj.GetType())
-        Dim target As Object = If(TypeOf obj Is Type, Nothing, obj)
-        Dim prop = t.GetProperty(name, flags)
-        If prop IsNot Nothing AndAlso args.Length = 0 Then Return prop.GetValue(target)
-        Dim fld = t.GetField(name, flags)
-        If fld IsNot Nothing Then Return fld.GetValue(target)
-        Return t.GetMethod(name, flags).Invoke(target, args)
+        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        If args.Length = 0 Then Return obj.GetType().GetProperty(name, flags).GetValue(obj)
+        Return obj.GetType().GetMethod(name, flags).Invoke(obj, args)
     End Function
 End Module
