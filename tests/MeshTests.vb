@@ -53,11 +53,14 @@ Public Class MeshTests
     End Sub
 
     <Fact>
-    Sub ExportEntireMeshWritesEveryFrameAndTheTextures()
+    Sub ExportEntireMeshAndCurrentFrameWriteTheFramesAndTheTextures()
         Dim dir As String = TempDir()
         OpenMesh(Sub(v)
                      v.ExportEntirelyDlg.SelectedPath = dir
                      v.btnExportEntireMesh.PerformClick()
+                     v.trbFrame.Value = 1
+                     v.ExportOBJDlg.InitialDirectory = dir
+                     v.btnExportCurrentFrame.PerformClick()
                  End Sub)
 
         Dim folder As String = Path.Combine(dir, "HERO")
@@ -72,5 +75,7 @@ Public Class MeshTests
                       "vt 0.000000 1.000000", "vt 0.000000 1.000000", "vt 0.000000 1.000000",
                       "vt 0.000000 1.000000", "vt 1.000000 1.000000", "vt 0.500000 0.000000",
                       "g Group1", "usemtl T1", "f 4/9/ 5/8/ 6/7/"}, obj)
+        ' Export current frame: one OBJ at the name the dialog offers, the same as frame 1 above.
+        Assert.Equal(obj, IO.File.ReadAllLines(Path.Combine(dir, "HERO_1.obj")))
     End Sub
 End Class

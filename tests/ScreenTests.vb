@@ -63,16 +63,45 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Sub SelectedAnimationOpensTheAnimationViewer()
+    Sub AssetListOpensTheAnimationAndMeshViewers()
         Dim file As String = Path.Combine(TempDir(), "ARCH.DAT")
         Dim chs As New PylAsset With {.Name = "A.CHS", .Data = Animation(3, Tuple.Create("ROOT", New Single() {0, 0, 0, 1, 2, 3, 4, 5, 6}, False))}
-        WriteColl(file, Asset("NOTE.TXT", {1}), Asset("A.CHS", chs.Data))
+        Dim bone As New TestBone With {.Name = "ROOT"}
+        bone.Verts.Add(New Vector(0, 0, 0))
+        WriteColl(file, Asset("NOTE.TXT", {1}), Asset("A.CHS", chs.Data), Asset("A.CHM", Mesh(bone)),
+                  Asset("A.CHT", TextureSet(Asset("T0", Pixels16(1, 1, 0)))), Asset("LONE.CHM", Mesh(bone)))
         Dim reader As New CollReader
         WithForm(Of CollReader)(Sub() reader.OpenFor(file),
             Sub(r)
                 Assert.Equal({"A.CHS"}, r.cmbViewAnimation.Items.Cast(Of String))
                 WithForm(Of CHSViewer)(Sub() r.lvAssets.Items(1).Selected = True,
                     Sub(f) Assert.Equal(2, f.trbFrame.Maximum))
+                ' A mesh with its .CHS and .CHT beside it opens in the 3D view; one without them
+                ' gives a message, and WithForm, finding no viewer, fails.
+                WithForm(Of MeshView3D)(Sub() r.lvAssets.Items(2).Selected = True, Sub(f) Assert.Equal("A - Pył Reader", f.Text))
+                Dim before As Integer = Answered
+                Assert.Throws(Of Sdk.TrueException)(Sub() WithForm(Of MeshView3D)(Sub() r.lvAssets.Items(4).Selected = True, Sub(f) Return))
+                Assert.NotEqual(before, Answered)
+                ' The custom combination opens only with all three pickers set.
+                r.cmbViewMesh.SelectedItem = "LONE.CHM"
+                r.cmbViewAnimation.SelectedIndex = 0
+                Assert.Throws(Of Sdk.TrueException)(Sub() WithForm(Of MeshView3D)(Sub() r.btnView.PerformClick(), Sub(f) Return))
+                r.cmbViewTextureSet.SelectedIndex = 0
+                WithForm(Of MeshView3D)(Sub() r.btnView.PerformClick(), Sub(f) Assert.Equal("LONE_A - Pył Reader", f.Text))
             End Sub)
+    End Sub
+
+    <Fact>
+    Sub StartOpensTheViewerForTheFile()
+        Dim dir As String = TempDir()
+        Dim ent As String = Path.Combine(dir, "LEVEL.ENT"), level As String = Path.Combine(dir, "LEVEL.DAT"), archive As String = Path.Combine(dir, "ARCH.DAT")
+        IO.File.WriteAllText(ent, EntityText("LevelManager", 2, 5, "1.00 2.00 3.00", "M") & "-1")
+        IO.File.WriteAllBytes(level, MapFileTests.SmallLevel())
+        WriteColl(Path.Combine(dir, "MAP.GFX"), Asset("16.0", Pixels16(1, 1, 0)), Asset("32.0", Pixels16(1, 1, 0)))
+        WriteColl(archive, Asset("NOTE.TXT", {1}))
+        Dim start As New MainForm
+        WithForm(Of EntitiesView)(Sub() start.OpenFile(ent), Sub(f) Assert.Equal(1, f.lvEntities.Items.Count))
+        WithForm(Of MapView3D)(Sub() start.OpenFile(level), Sub(f) Assert.Equal(level & " - Pył Reader", f.Text))
+        WithForm(Of CollReader)(Sub() start.OpenFile(archive), Sub(f) Assert.Equal(1, f.lvAssets.Items.Count))
     End Sub
 End Class

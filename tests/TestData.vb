@@ -201,7 +201,7 @@ Module TestData
     ''' <summary>
     ''' Runs open, which shows a modal form, and calls work once a visible form of type T is open,
     ''' then closes it. Meanwhile each message box and folder dialog of Windows Forms is answered
-    ''' with its OK button.
+    ''' with its OK button, and each save dialog with its Save button.
     ''' </summary>
     Sub WithForm(Of T As Form)(ByVal open As Action, ByVal work As Action(Of T))
         Dim failure As Exception = Nothing
@@ -221,7 +221,7 @@ Module TestData
                                     End Sub
             AddHandler answerer.Tick, Sub()
                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Assembly Is GetType(Form).Assembly).ToList()
-                                              Dim ok As Button = AllControls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Text = "OK")
+                                              Dim ok As Button = AllControls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Text = "OK" OrElse b.Text = "Save")
                                               If ok IsNot Nothing Then ok.PerformClick() : Answered += 1
                                           Next
                                       End Sub
