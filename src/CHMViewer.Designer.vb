@@ -63,6 +63,7 @@ Partial Class CHMViewer
         Me.Controls.Add(Me.cmbBone)
         Me.Controls.Add(Me.Label1)
         Me.DoubleBuffered = True
+        Me.ResizeRedraw = True
         Me.Name = "CHMViewer"
         Me.Text = "Mesh Preview"
         Me.ResumeLayout(False)

@@ -25,7 +25,7 @@ Class CollFile
                 Assets.Add(a)
             Next
 
-            If f.BaseStream.Position <> Assets(0).Offset Then
+            If Assets.Count > 0 AndAlso f.BaseStream.Position <> Assets(0).Offset Then
                 Throw New InvalidDataException
             End If
 

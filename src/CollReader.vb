@@ -64,9 +64,13 @@ Public Class CollReader
                     Case PylAsset.AssetType.Bitmap
                         ' The extension is appended to the full asset name, so A.CHT is saved as
                         ' A.CHT.PNG.
-                        Asset.ToBitmap.Save(outFile & ".PNG")
+                        Using bmp As Bitmap = Asset.ToBitmap
+                            bmp.Save(outFile & ".PNG")
+                        End Using
                     Case PylAsset.AssetType.PICBitmap
-                        Asset.ToPICBitmap.Save(outFile & ".PNG")
+                        Using bmp As Bitmap = Asset.ToPICBitmap
+                            bmp.Save(outFile & ".PNG")
+                        End Using
                     Case PylAsset.AssetType.CHTTextureSet
                         ' A texture set becomes a folder named after the asset, holding one PNG
                         ' per texture, each checked to stay inside that folder.
@@ -77,6 +81,7 @@ Public Class CollReader
                             If IsInsideFolder(header, texFile) Then
                                 CHTTexture.Bitmap.Save(texFile)
                             End If
+                            CHTTexture.Bitmap.Dispose()
                         Next
                     Case Else
                         IO.File.WriteAllBytes(outFile, Asset.Data)

@@ -14,8 +14,9 @@ Friend Class Entities
 		Using R As New System.IO.StreamReader(file, System.Text.Encoding.GetEncoding(1250))
 			Do Until R.EndOfStream
 				Dim Line As String = R.ReadLine()
-				' A line beginning with "; " starts a new entity. The first line of the file must
-				' be one, or there is no entity to append to.
+				' A line beginning with "; " starts a new entity. A file of no entities holds only
+				' the -1 terminator that Save writes; any other first line has no entity to append to.
+				If EntityTexts.Count = 0 AndAlso Line = "-1" Then Exit Do
 				If Line.StartsWith("; ") Then EntityTexts.Add(New System.Text.StringBuilder())
 				EntityTexts(EntityTexts.Count - 1).Append(Line)
 				' No line break is added after the final line of the file, so the -1 check below
@@ -27,7 +28,8 @@ Friend Class Entities
 			Dim Text As String = EntityTexts(I).ToString()
 			If I = EntityTexts.Count - 1 Then
 				' Only the last entity carries the -1 terminator that Save writes, and it is cut
-				' off before parsing. An empty file gives no entities and skips this check.
+				' off before parsing. An empty file, or one holding only the terminator, gives no
+				' entities and skips this check.
 				If Not Text.EndsWith("-1") Then Throw New System.IO.InvalidDataException()
 				Text = Text.Substring(0, Text.Length - 2)
 			End If

@@ -85,7 +85,7 @@ Public Class MapAnalyzer
         Dim max_iSurf As Integer = 0
         Dim max_iOtherSurf As Integer = 0
 
-        For i As Integer = 0 To curFile.Surfaces.Length - 2
+        For i As Integer = 0 To curFile.Surfaces.Length - 1
             Dim surface = curFile.Surfaces(i)
 
             max_iC = Math.Max(max_iC, surface.iC)
@@ -143,6 +143,8 @@ Public Class MapAnalyzer
         nuCellX.Value = 0
         nuCellY.Value = 0
         nuCellZ.Value = 0
+        ' The values were already 0, which raises no ValueChanged, so cell (0, 0, 0) is listed here.
+        nuCellX_ValueChanged(Nothing, Nothing)
         Me.Text = file & " - Pył Reader"
         ' Blocks until the user closes the form.
         ShowDialog()
@@ -193,6 +195,7 @@ Public Class MapAnalyzer
                 e.Graphics.DrawString(tCell.NumPolys, Font, Brushes.Black, (tCell.CellX + 0.125) / curFile.NumCellsX * pPolycount.Width, (tCell.CellZ + 0.125) / curFile.NumCellsZ * pPolycount.Height)
             End If
         Next
+        br.Dispose()
     End Sub
 
     Private Sub nuPolycountY_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nuCellY.ValueChanged

@@ -69,9 +69,11 @@ Public Class MapGLViewControl
     ' Loads or reloads all OpenGL textures.
     Friend Sub LoadTextures()
         Dim texfile As CollFile = New CollFile(GetTexturesFile())
+        ' A reload replaces the textures loaded before.
+        Me.Textures.Clear()
         For Each asset As PylAsset In texfile.Assets
-            ' Asset names are split on dots; the first part keys the texture dictionary, and
-            ' CInt throws if it is not numeric.
+            ' Asset names are split on dots into flags and the texture index, which keys the
+            ' texture dictionary; CInt throws if either is not numeric.
             Dim bits As String() = asset.Name.Split(New [Char]() {"."c})
             Dim flags As Integer = CInt(bits(0))
             Dim baseIndex As Integer = CInt(bits(1))
@@ -83,8 +85,8 @@ Public Class MapGLViewControl
             GL.glTexParameteri(GL.GL_TEXTURE_2D, GL.GL_TEXTURE_MAG_FILTER, GL.GL_LINEAR)
 
             ' If two assets share a key, only the first is kept.
-            If Not Me.Textures.ContainsKey(flags) Then
-                Me.Textures.Add(flags, New TextureInfo() With {.Texture = tex, .Bitmap = bitmap})
+            If Not Me.Textures.ContainsKey(baseIndex) Then
+                Me.Textures.Add(baseIndex, New TextureInfo() With {.Texture = tex, .Bitmap = bitmap})
             End If
         Next
     End Sub
@@ -284,7 +286,7 @@ Public Class MapGLViewControl
         Dim r(3) As Byte
         ' OpenGL window rows count up from the bottom while control coordinates count down
         ' from the top, so Y is flipped before reading the single pixel.
-        GL.glReadPixels(pos.X, Me.Height - pos.Y, 1, 1, GL.GL_RGB, GL.GL_UNSIGNED_BYTE, r)
+        GL.glReadPixels(pos.X, Me.Height - 1 - pos.Y, 1, 1, GL.GL_RGB, GL.GL_UNSIGNED_BYTE, r)
         Return (r(0) Or (CInt(r(1)) << 8) Or (CInt(r(2)) << 16)) - 1
     End Function
 

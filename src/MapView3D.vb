@@ -137,10 +137,6 @@ Public Class MapView3D
             Me.CameraMoveMode = CameraMovement.None
         End If
 
-        If Me.CameraMoveMode <> CameraMovement.None Then
-            Me.WrapMouse()
-        End If
-
         Dim dx As Integer = e.X - Me.PrevMouseX
         Dim dy As Integer = e.Y - Me.PrevMouseY
 
@@ -192,6 +188,11 @@ Public Class MapView3D
 
         Me.PrevMouseX = e.X
         Me.PrevMouseY = e.Y
+
+        ' Wrapping comes after this move's delta, and shifts the previous position it just set.
+        If Me.CameraMoveMode <> CameraMovement.None Then
+            Me.WrapMouse()
+        End If
     End Sub
 
     ''' <summary>
@@ -361,7 +362,9 @@ Public Class MapView3D
                     ' A combination already on disk is not written again, so surfaces sharing a
                     ' texture pair produce one file.
                     If IO.File.Exists(combName) = False Then
-                        CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.Texture)).Bitmap, Me.myGLView.Textures(CInt(s.AlphaTexture)).Bitmap).Save(combName)
+                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.Texture)).Bitmap, Me.myGLView.Textures(CInt(s.AlphaTexture)).Bitmap)
+                            comb.Save(combName)
+                        End Using
                     End If
 
                 End If
@@ -370,7 +373,9 @@ Public Class MapView3D
                 If s.BrokenTexture <> -1 And s.BrokenAlphaTexture <> -1 Then
                     Dim combName As String = IO.Path.Combine(dir, "Alpha_" & CInt(s.BrokenTexture) & "_" & CInt(s.BrokenAlphaTexture) & ".PNG")
                     If IO.File.Exists(combName) = False Then
-                        CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.BrokenTexture)).Bitmap, Me.myGLView.Textures(CInt(s.BrokenAlphaTexture)).Bitmap).Save(combName)
+                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.BrokenTexture)).Bitmap, Me.myGLView.Textures(CInt(s.BrokenAlphaTexture)).Bitmap)
+                            comb.Save(combName)
+                        End Using
                     End If
                 End If
             Next
@@ -428,8 +433,10 @@ Public Class MapView3D
 
         Dim objVerts As New System.Text.StringBuilder
         For Each vert As Map.Vertex In myMap.Verts
-            ' Z is negated for the OBJ, the same flip applied to the breakable-wall meshes.
-            objVerts.AppendLine("v " & vert.Position.X & " " & vert.Position.Y & " " & (-vert.Position.Z))
+            ' Z is negated for the OBJ, the same flip applied to the breakable-wall meshes. The
+            ' invariant culture keeps the numbers the same on every locale.
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            objVerts.AppendLine("v " & vert.Position.X.ToString(inv) & " " & vert.Position.Y.ToString(inv) & " " & (-vert.Position.Z).ToString(inv))
         Next
 
         'Create UV coords
@@ -761,10 +768,11 @@ Public Class MapView3D
                     Next
                     w.WriteLine(My.Resources.T3DLadderBegin)
                     w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal((min + max) / 2.0F).ToUnrealString)
-                    ' Example: a ladder box 512 units along X gives a scale of 2 on that axis.
+                    ' Example: a ladder box 512 units along X gives a scale of 2 on that axis. ToUnreal
+                    ' negates the Z extent that becomes Y.
                     Dim main As Vector = ToUnreal(((max - min) / 256.0F))
                     main.X = CType(Math.Max(0.125, main.X), Single)
-                    main.Y = CType(Math.Max(0.125, main.Y), Single)
+                    main.Y = CType(Math.Max(0.125, -main.Y), Single)
                     w.WriteLine(vbTab & vbTab & "MainScale=(Scale=" & main.ToUnrealString & ",SheerAxis=SHEER_ZX)")
 
                     w.WriteLine(My.Resources.T3DLadderEnd)

@@ -174,7 +174,8 @@ Public Class MeshGLViewControl
             Dim frame As Integer = myForm.trbFrame.Value
 
             For Each b As CHSBone In myForm.MyAnim.Bones
-                Dim cb As CHMBone = myForm.MyMesh.Bones.Find(Function(x) x.Name = b.Name)
+                ' An animation bone that the mesh lacks draws as an empty bone.
+                Dim cb As CHMBone = If(myForm.MyMesh.Bones.Find(Function(x) x.Name = b.Name), New CHMBone)
                 glPushMatrix()
                 ' trbFrame.Value must be a valid index into every bone's Frames.
                 Dim cf As CHSFrame = b.Frames(frame)

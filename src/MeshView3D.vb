@@ -160,9 +160,6 @@ Public Class MeshView3D
     If e.Button = MouseButtons.None Then
       CameraMoveMode = CameraMovement.None
     End If
-    If (CameraMoveMode <> CameraMovement.None) Then
-      WrapMouse()
-    End If
     Dim RelX As Integer = e.X - PrevMouseX
     Dim RelY As Integer = e.Y - PrevMouseY
     Select Case CameraMoveMode
@@ -198,7 +195,10 @@ Public Class MeshView3D
     End Select
     PrevMouseX = e.X
     PrevMouseY = e.Y
-
+    ' Wrapping comes after this move's delta, and shifts the previous position it just set.
+    If (CameraMoveMode <> CameraMovement.None) Then
+      WrapMouse()
+    End If
   End Sub
 
   ''' <summary>
@@ -317,8 +317,8 @@ Public Class MeshView3D
 
           'Write the bone's layout for this frame
           .WriteLine("o " & bone.Name)
-          ' Each animation bone needs a mesh bone with the same name.
-          Dim mbone As CHMBone = mesh.Bones.Find(Function(x) x.Name = bone.Name)
+          ' An animation bone that the mesh lacks has no vertices or polygons to write.
+          Dim mbone As CHMBone = If(mesh.Bones.Find(Function(x) x.Name = bone.Name), New CHMBone)
           ' iFrame must be a valid frame index for every bone.
           Dim frame As CHSFrame = bone.Frames(iFrame)
           For Each vtx As CHMVertex In mbone.Vertices
@@ -407,7 +407,7 @@ Public Class MeshView3D
     Dim mbones As New List(Of CHMBone)
     Dim numVerts As Integer = 0
     For Each bone As CHSBone In animation.Bones
-      Dim mbone As CHMBone = mesh.Bones.Find(Function(x) x.Name = bone.Name)
+      Dim mbone As CHMBone = If(mesh.Bones.Find(Function(x) x.Name = bone.Name), New CHMBone)
       mbones.Add(mbone)
       numVerts += mbone.Vertices.Count
     Next

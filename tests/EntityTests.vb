@@ -48,6 +48,9 @@ Public Class EntityTests
         Dim again As New Entities(saved)
         Assert.Equal(ents.t.Select(Function(e) e.ToString()), again.t.Select(Function(e) e.ToString()))
         Assert.EndsWith("-1", IO.File.ReadAllText(saved))
+        ' A list of no entities is saved as the end mark alone, and loads again.
+        Call New Entities().Save(saved)
+        Assert.Empty(New Entities(saved).t)
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
 Public Class MapViewTests
     ' Two floor halves seen from the player start: surface 0 (texture width 32) at world X < 0,
-    ' surface 1 (texture width 64) at X > 0. Behind the camera: 41 more textures, a ladder and a
-    ' breakable wall.
+    ' surface 1 (texture width 64) at X > 0. Behind the camera: 41 more textures, a ladder leaning
+    ' 64 units along Z and a breakable wall. Texture assets are named flags.index.
     Private Shared Function WriteLevel() As String
         Dim dir As String = Path.Combine(TempDir(), "LEVEL1")
         Directory.CreateDirectory(dir)
@@ -11,7 +11,7 @@ Public Class MapViewTests
             New TestSurface With {.Texture = 16, .AlphaTexture = 32}}
         Dim polys As New List(Of Integer()) From {New Integer() {0, 0, 1, 4, 3}, New Integer() {1, 1, 2, 5, 4}}
         Dim textures As New List(Of Tuple(Of String, Byte())) From {
-            Asset("16.0", Pixels16(1, 1, RGB555(255, 0, 0))), Asset("32.0", Pixels16(1, 1, RGB555(0, 128, 0)))}
+            Asset("0.16", Pixels16(1, 1, RGB555(255, 0, 0))), Asset("0.32", Pixels16(1, 1, RGB555(0, 128, 0)))}
         Dim addQuad = Sub(x As Integer, y As Integer, z As Integer, surf As TestSurface)
                           Dim first As Integer = verts.Count \ 3
                           verts.AddRange(New Short() {x, y, z, x + 10, y, z, x + 10, y + 30, z, x, y + 30, z})
@@ -19,10 +19,11 @@ Public Class MapViewTests
                           polys.Add({surfaces.Count - 1, first, first + 1, first + 2, first + 3})
                       End Sub
         For k = 3 To 41
-            textures.Add(Asset((16 * k) & ".0", Pixels16(1, 1, 0)))
+            textures.Add(Asset("0." & (16 * k), Pixels16(1, 1, 0)))
             addQuad(20 * k, 0, 5000, New TestSurface With {.Texture = 16 * k})
         Next
         addQuad(0, 0, 6000, New TestSurface With {.Texture = 48, .SpecialBehavior = 1792})
+        verts(verts.Count - 4) = 6064 : verts(verts.Count - 1) = 6064
         addQuad(100, 20, 6000, New TestSurface With {.Texture = 16, .AlphaTexture = 32, .BrokenTexture = 48, .BrokenAlphaTexture = 32, .SpecialBehavior2 = 257})
         IO.File.WriteAllBytes(Path.Combine(dir, "LEVEL.DAT"), Level(verts.ToArray(), surfaces.ToArray(), polys.ToArray()))
         WriteColl(Path.Combine(dir, "MAP.GFX"), textures.ToArray())
@@ -66,6 +67,20 @@ Public Class MapViewTests
                 Assert.Equal("", v.tbClickedSurface.Text)
             End Sub)
     End Sub
+    <Fact>
+    Sub DragAcrossTheEdgeTurnsByTheRealMotion()
+        Dim file As String = WriteLevel()
+        Dim view As New MapView3D
+        WithForm(Of MapView3D)(Sub() view.OpenFor(file),
+            Sub(v)
+                Dim gl As MapGLViewControl = DirectCast(Member(v, "myGLView"), MapGLViewControl)
+                ' 0.18 degrees a pixel: 10 pixels up to the warp, then 2 more from the left edge.
+                Dim turned As Single() = DragAcrossRightEdge(gl, Function() gl.CameraRotationH)
+                Assert.Equal(-1.8, turned(0), 3)
+                Assert.Equal(-2.16, turned(1), 3)
+            End Sub)
+    End Sub
+
     <Fact>
     Sub ExportMapWritesObjPartsTexturesAndT3D()
         Dim file As String = WriteLevel()
@@ -112,7 +127,7 @@ Public Class MapViewTests
         Assert.Contains("Class=Mover Name=Mover0" & vbLf & vbTab & vbTab & "BasePos=(X=-300.000000,Y=900.000000,Z=0.000000)", t3d)
         Assert.Contains("Mesh=Mesh'DOOR.CHM'", t3d)
         Assert.Contains("Class=LadderVolume", t3d)
-        Assert.Contains("Location=(X=5.000000,Y=-6000.000000,Z=15.000000)" & vbLf & vbTab & vbTab & "MainScale=(Scale=(X=0.125000,Y=0.125000,Z=0.117188),SheerAxis=SHEER_ZX)" & vbLf & vbTab & "End Actor", t3d)
+        Assert.Contains("Location=(X=5.000000,Y=-6032.000000,Z=15.000000)" & vbLf & vbTab & vbTab & "MainScale=(Scale=(X=0.125000,Y=0.250000,Z=0.117188),SheerAxis=SHEER_ZX)" & vbLf & vbTab & "End Actor", t3d)
         Assert.Contains("Class=BreakableWall Name=BreakableWall0" & vbLf & vbTab & vbTab & "Location=(X=105.000000,Y=-6000.000000,Z=35.000000)" & vbLf &
                         vbTab & vbTab & "Mesh=Mesh'BreakableWall42SM'" & vbLf & vbTab & vbTab & "Skin=Texture'Alpha_16_32'" & vbLf & vbTab & vbTab & "BrokenSkin=Texture'Alpha_48_32'", t3d)
     End Sub

@@ -1,6 +1,7 @@
 Public Class MeshTests
-    ' Mesh bones B1 then B0; the animation names B0 then B1 and has two frames. B1 turns a quarter
-    ' about Y: (x, y, z) goes to (z, y, -x), then moves by (0, 5, 0) and (0, 5, 1).
+    ' Mesh bones B1 then B0; the animation names B0, B1 and GONE, which the mesh lacks, and has two
+    ' frames. B1 turns a quarter about Y: (x, y, z) goes to (z, y, -x), then moves by (0, 5, 0) and
+    ' (0, 5, 1).
     Private Shared Sub OpenMesh(ByVal work As Action(Of MeshView3D))
         Dim b0 As New TestBone With {.Name = "B0"}
         b0.Verts.AddRange({New Vector(0, 0, 0), New Vector(1, 0, 0), New Vector(0, 1, 0)})
@@ -13,12 +14,24 @@ Public Class MeshTests
         b1.Polys.Add(New Single() {2, 1, 0, 1, 0, 512, 256, 0, 0, 512})
         Dim chm As New PylAsset With {.Name = "A.CHM", .Data = Mesh(b1, b0)}
         Dim chs As New PylAsset With {.Name = "A.CHS", .Data = Animation(2, Tuple.Create("B0", New Single() {0, 0, 0, 10, 0, 0}, False),
-                                                                           Tuple.Create("B1", New Single() {0, 5, 0, 0, 5, 1}, True))}
+                                                                           Tuple.Create("B1", New Single() {0, 5, 0, 0, 5, 1}, True),
+                                                                           Tuple.Create("GONE", New Single() {0, 0, 0, 0, 0, 0}, False))}
         Dim textures As New List(Of CHTTexture) From {
             New CHTTexture With {.Name = "T0", .Bitmap = New Bitmap(4, 2)},
             New CHTTexture With {.Name = "T1", .Bitmap = New Bitmap(2, 2)}}
         textures(1).Bitmap.SetPixel(1, 0, Color.Blue)
         WithForm(Of MeshView3D)(Sub() MeshView3D.OpenFor("HERO", chm.ToCHMMesh(), chs.ToCHSAnimation(), textures), work)
+    End Sub
+
+    <Fact>
+    Sub DragAcrossTheEdgeTurnsByTheRealMotion()
+        OpenMesh(Sub(v)
+                     Dim gl As MeshGLViewControl = DirectCast(Member(v, "myGLView"), MeshGLViewControl)
+                     ' 0.18 degrees a pixel: 10 pixels up to the warp, then 2 more from the left edge.
+                     Dim turned As Single() = DragAcrossRightEdge(gl, Function() gl.CameraRotationH)
+                     Assert.Equal(-1.8, turned(0), 3)
+                     Assert.Equal(-2.16, turned(1), 3)
+                 End Sub)
     End Sub
 
     <Fact>
@@ -74,7 +87,8 @@ Public Class MeshTests
                       "v -4.000000 8.000000 -1.000000", "v -1.000000 5.000000 1.000000", "v -1.000000 6.000000 0.000000",
                       "vt 0.000000 1.000000", "vt 0.000000 1.000000", "vt 0.000000 1.000000",
                       "vt 0.000000 1.000000", "vt 1.000000 1.000000", "vt 0.500000 0.000000",
-                      "g Group1", "usemtl T1", "f 4/9/ 5/8/ 6/7/"}, obj)
+                      "g Group1", "usemtl T1", "f 4/9/ 5/8/ 6/7/",
+                      "o GONE"}, obj)
         ' Export current frame: one OBJ at the name the dialog offers, the same as frame 1 above.
         Assert.Equal(obj, IO.File.ReadAllLines(Path.Combine(dir, "HERO_1.obj")))
     End Sub

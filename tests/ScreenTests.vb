@@ -12,7 +12,10 @@ Public Class ScreenTests
     <Fact>
     Sub MapAnalyzerListsTheLevel()
         Dim file As String = Path.Combine(TempDir(), "LEVEL.DAT")
-        IO.File.WriteAllBytes(file, MapFileTests.SmallLevel())
+        ' The last surface (record at 84 + 4 * 10 + 63) holds the largest iC and other-surface index.
+        Dim level As Byte() = MapFileTests.SmallLevel()
+        level(187 + 29) = 5 : level(187 + 31) = 6
+        IO.File.WriteAllBytes(file, level)
         Dim analyzer As New MapAnalyzer
         WithForm(Of MapAnalyzer)(Sub() analyzer.OpenFor(file),
             Sub(f)
@@ -23,11 +26,12 @@ Public Class ScreenTests
                 Assert.Equal({"0", "0", "0", "0", "2", "2"}, Texts(f.lvCells.Items(0)))
                 Assert.Contains("   NumSurfaces: 2" & vbCrLf & "  min_numVerts: 3" & vbCrLf & "  max_numVerts: 3" & vbCrLf & "max_iVertIndices: 3", f.labSanityCheck.Text)
                 Assert.Contains("         max_e: 3" & vbCrLf & "          NumA: 4", f.labSanityCheck.Text)
-                ' Cell (0, 0, 0) lists both polygons' vertices, a blank row after each; (1, 0, 0) is empty.
+                Assert.StartsWith("        max_iC: 5" & vbCrLf & "          NumC: 2" & vbCrLf & "max_iOtherSurf: 6" & vbCrLf, f.labSanityCheck.Text)
+                ' Cell (0, 0, 0), shown first, lists both polygons' vertices, a blank row after each;
+                ' (1, 0, 0) is empty.
+                Assert.Equal({"0", "100", "100", " ", "0", "100", "0", " "}, f.lvCellVerts.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 f.nuCellX.Value = 1
                 Assert.Equal(0, f.lvCellVerts.Items.Count)
-                f.nuCellX.Value = 0
-                Assert.Equal({"0", "100", "100", " ", "0", "100", "0", " "}, f.lvCellVerts.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             End Sub)
     End Sub
 
@@ -97,7 +101,7 @@ Public Class ScreenTests
         Dim ent As String = Path.Combine(dir, "LEVEL.ENT"), level As String = Path.Combine(dir, "LEVEL.DAT"), archive As String = Path.Combine(dir, "ARCH.DAT")
         IO.File.WriteAllText(ent, EntityText("LevelManager", 2, 5, "1.00 2.00 3.00", "M") & "-1")
         IO.File.WriteAllBytes(level, MapFileTests.SmallLevel())
-        WriteColl(Path.Combine(dir, "MAP.GFX"), Asset("16.0", Pixels16(1, 1, 0)), Asset("32.0", Pixels16(1, 1, 0)))
+        WriteColl(Path.Combine(dir, "MAP.GFX"), Asset("0.16", Pixels16(1, 1, 0)), Asset("0.32", Pixels16(1, 1, 0)))
         WriteColl(archive, Asset("NOTE.TXT", {1}))
         Dim start As New MainForm
         WithForm(Of EntitiesView)(Sub() start.OpenFile(ent), Sub(f) Assert.Equal(1, f.lvEntities.Items.Count))

@@ -237,6 +237,24 @@ Module TestData
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) AllControls(x).Concat({x}))
     End Function
 
+    ''' <summary>
+    ''' A right-button drag in a 3D view from 5 pixels inside its right edge to 5 pixels past it,
+    ''' where the view warps the pointer to its left edge, then on to X = 7. Returns how far turn
+    ''' has changed after each of the two moves.
+    ''' </summary>
+    Function DragAcrossRightEdge(ByVal gl As Control, ByVal turn As Func(Of Single)) As Single()
+        Dim y As Integer = gl.Height \ 2, start As Single = turn()
+        Dim send = Function(x As Integer, handler As String) As Single
+                       Cursor.Position = gl.PointToScreen(New Point(x, y))
+                       Member(gl, handler, New MouseEventArgs(MouseButtons.Right, 0, x, y, 0))
+                       Return turn() - start
+                   End Function
+        send(gl.Width - 5, "OnMouseDown")
+        Dim turned As Single() = {send(gl.Width + 5, "OnMouseMove"), send(7, "OnMouseMove")}
+        send(7, "OnMouseUp")
+        Return turned
+    End Function
+
     ''' <summary>A private property of an object, or the result of its private method.</summary>
     Function Member(ByVal obj As Object, ByVal name As String, ByVal ParamArray args As Object()) As Object
         Const flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
