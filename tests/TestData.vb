@@ -239,10 +239,10 @@ Module TestData
 
     ''' <summary>
     ''' A right-button drag in a 3D view from 5 pixels inside its right edge to 5 pixels past it,
-    ''' where the view warps the pointer to its left edge, then on to X = 7. Returns how far turn
-    ''' has changed after each of the two moves.
+    ''' where the view warps the pointer to its left edge, then on to X = 7. At 0.18 degrees a
+    ''' pixel, turn must change by 10 pixels' worth up to the warp, then by 2 more.
     ''' </summary>
-    Function DragAcrossRightEdge(ByVal gl As Control, ByVal turn As Func(Of Single)) As Single()
+    Sub DragAcrossRightEdge(ByVal gl As Control, ByVal turn As Func(Of Single))
         Dim y As Integer = gl.Height \ 2, start As Single = turn()
         Dim send = Function(x As Integer, handler As String) As Single
                        Cursor.Position = gl.PointToScreen(New Point(x, y))
@@ -250,10 +250,10 @@ Module TestData
                        Return turn() - start
                    End Function
         send(gl.Width - 5, "OnMouseDown")
-        Dim turned As Single() = {send(gl.Width + 5, "OnMouseMove"), send(7, "OnMouseMove")}
+        Assert.Equal(-1.8, send(gl.Width + 5, "OnMouseMove"), 3)
+        Assert.Equal(-2.16, send(7, "OnMouseMove"), 3)
         send(7, "OnMouseUp")
-        Return turned
-    End Function
+    End Sub
 
     ''' <summary>A private property of an object, or the result of its private method.</summary>
     Function Member(ByVal obj As Object, ByVal name As String, ByVal ParamArray args As Object()) As Object
