@@ -432,10 +432,10 @@ Public Class MapView3D
         Const objectsPerFile As Integer = 40
 
         Dim objVerts As New System.Text.StringBuilder
+        ' The invariant culture keeps the numbers the same on every locale.
+        Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
         For Each vert As Map.Vertex In myMap.Verts
-            ' Z is negated for the OBJ, the same flip applied to the breakable-wall meshes. The
-            ' invariant culture keeps the numbers the same on every locale.
-            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            ' Z is negated for the OBJ, the same flip applied to the breakable-wall meshes.
             objVerts.AppendLine("v " & vert.Position.X.ToString(inv) & " " & vert.Position.Y.ToString(inv) & " " & (-vert.Position.Z).ToString(inv))
         Next
 
