@@ -163,9 +163,8 @@ Friend Class Bulb
 	''' on reading come out empty.
 	''' </summary>
 	Protected Overrides Function ToStringInternal() As String
-		Dim Result As String = MyBase.ToStringInternal()
 		Dim Builder As New System.Text.StringBuilder()
-		Builder.Append(Result)
+		Builder.Append(MyBase.ToStringInternal())
 		Builder.AppendLine()
 		Builder.AppendLine(Zero)
 		Builder.AppendLine(Zero2)

@@ -29,12 +29,10 @@ Public Class EntitiesView
                 ent.Unknown6 & vbNewLine & vbNewLine
             txt += "List1:" + vbNewLine
             For Each s As Entity.ThreeInts In ent.List1
-                Dim stun As Entity.ThreeInts = s
                 txt &= s.A & " " & s.B & " " & s.C & vbNewLine
             Next
             txt += vbNewLine + "List2 (assets?):" + vbNewLine
             For Each s As Entity.ThreeInts In ent.List2
-                Dim stun As Entity.ThreeInts = s
                 txt &= s.A & " " & s.B & " " & s.C & vbNewLine
             Next
             txt += vbNewLine + "Other:" + vbNewLine

@@ -53,9 +53,8 @@ Friend Class EntityWithMesh
     End Sub
 
     Protected Overrides Function ToStringInternal() As String
-        Dim s = MyBase.ToStringInternal()
         Dim sb As New Text.StringBuilder
-        sb.Append(s)
+        sb.Append(MyBase.ToStringInternal())
         sb.AppendLine(NumToStr2(Unknown21) & " " & NumToStr2(Unknown21b) & " " & Unknown21c)
         sb.AppendLine(Unknown22)
         sb.AppendLine(Unknown23)

@@ -112,26 +112,26 @@ Public Class MapAnalyzer
 
         ' Each maximum index sits beside the length of the array it is read against. The labels
         ' are padded so the colons line up in the fixed-width Consolas font.
-        labSanityCheck.Text = "        max_iC: " & max_iC & Chr(13) & Chr(10) & _
-            "          NumC: " & curFile.ArrayC.Length & Chr(13) & Chr(10) & _
-            "max_iOtherSurf: " & max_iOtherSurf & Chr(13) & Chr(10) & _
-            "   NumSurfaces: " & curFile.Surfaces.Length & Chr(13) & Chr(10) & _
-            "  min_numVerts: " & min_numVerts & Chr(13) & Chr(10) & _
-            "  max_numVerts: " & max_numVerts & Chr(13) & Chr(10) & _
-            "max_iVertIndices: " & max_iVertIndices & Chr(13) & Chr(10) & _
-            "          NumE: " & curFile.VertIndices.Length & Chr(13) & Chr(10) & _
-            "         max_e: " & max_e & Chr(13) & Chr(10) & _
-            "          NumA: " & curFile.Verts.Length & Chr(13) & Chr(10) & _
-            "          NumL: " & curFile.ArrayL.Length & Chr(13) & Chr(10) & _
-            "     max_iSurf: " & max_iSurf & Chr(13) & Chr(10) & _
-            "   NumSurfaces: " & curFile.Surfaces.Length & Chr(13) & Chr(10) & _
-            "max_iFirstPoly: " & max_iLastPolyExcl & Chr(13) & Chr(10) & _
-            "      NumPolys: " & curFile.Polygons.Length & Chr(13) & Chr(10) & _
-            "     max_cellX: " & max_cellX & Chr(13) & Chr(10) & _
-            "     NumCellsX: " & curFile.NumCellsX & Chr(13) & Chr(10) & _
-            "     max_cellY: " & max_cellY & Chr(13) & Chr(10) & _
-            "     NumCellsY: " & curFile.NumCellsY & Chr(13) & Chr(10) & _
-            "     max_cellZ: " & max_cellZ & Chr(13) & Chr(10) & _
+        labSanityCheck.Text = "        max_iC: " & max_iC & vbCrLf & _
+            "          NumC: " & curFile.ArrayC.Length & vbCrLf & _
+            "max_iOtherSurf: " & max_iOtherSurf & vbCrLf & _
+            "   NumSurfaces: " & curFile.Surfaces.Length & vbCrLf & _
+            "  min_numVerts: " & min_numVerts & vbCrLf & _
+            "  max_numVerts: " & max_numVerts & vbCrLf & _
+            "max_iVertIndices: " & max_iVertIndices & vbCrLf & _
+            "          NumE: " & curFile.VertIndices.Length & vbCrLf & _
+            "         max_e: " & max_e & vbCrLf & _
+            "          NumA: " & curFile.Verts.Length & vbCrLf & _
+            "          NumL: " & curFile.ArrayL.Length & vbCrLf & _
+            "     max_iSurf: " & max_iSurf & vbCrLf & _
+            "   NumSurfaces: " & curFile.Surfaces.Length & vbCrLf & _
+            "max_iFirstPoly: " & max_iLastPolyExcl & vbCrLf & _
+            "      NumPolys: " & curFile.Polygons.Length & vbCrLf & _
+            "     max_cellX: " & max_cellX & vbCrLf & _
+            "     NumCellsX: " & curFile.NumCellsX & vbCrLf & _
+            "     max_cellY: " & max_cellY & vbCrLf & _
+            "     NumCellsY: " & curFile.NumCellsY & vbCrLf & _
+            "     max_cellZ: " & max_cellZ & vbCrLf & _
             "     NumCellsZ: " & curFile.NumCellsZ
 
         ' Cell indices start at zero, so the last valid cell is the count minus one. Maximum is

@@ -46,7 +46,7 @@ Public Class MapGLViewControl
 
     Protected Overrides Sub DisposeContext()
         MyBase.DisposeContext()
-        GLU.glDeleteLists(LevelGeometryDisplayList, 1)
+        GL.glDeleteLists(LevelGeometryDisplayList, 1)
     End Sub
 
     Private Function GetTexturesFile() As String
@@ -98,11 +98,11 @@ Public Class MapGLViewControl
         ' OpenGL immediate mode
 
         If Me.LevelGeometryDisplayList = 0 Then
-            Me.LevelGeometryDisplayList = GLU.glGenLists(1)
+            Me.LevelGeometryDisplayList = GL.glGenLists(1)
         End If
         ' Compiling into an existing list replaces its contents, so a rebuild reuses the same
         ' handle.
-        GLU.glNewList(Me.LevelGeometryDisplayList, GL.GL_COMPILE)
+        GL.glNewList(Me.LevelGeometryDisplayList, GL.GL_COMPILE)
 
         FastGL.BeginDrawing()
 
@@ -125,7 +125,7 @@ Public Class MapGLViewControl
             If surf.Texture <> &HFFFFFFFF Then
                 ' Every other texture index must have been loaded by LoadTextures, or the
                 ' dictionary lookup throws.
-                Dim pylTex As TextureInfo = DirectCast(Me.Textures(surf.Texture), TextureInfo)
+                Dim pylTex As TextureInfo = Me.Textures(surf.Texture)
                 FastGL.SetTexture(pylTex.Texture)
             Else
                 FastGL.SetTexture(Nothing)
@@ -147,7 +147,7 @@ Public Class MapGLViewControl
         ' geometry to be recorded in the list.
         FastGL.EndDrawing()
 
-        GLU.glEndList()
+        GL.glEndList()
     End Sub
 
     Protected Overrides Sub OnSizeChanged(e As EventArgs)
@@ -155,13 +155,13 @@ Public Class MapGLViewControl
         Dim sz As Size = Me.Size
 
         GL.glMatrixMode(GL.GL_PROJECTION)
-        GLU.glLoadIdentity()
+        GL.glLoadIdentity()
         ' The far plane of 65536 matches the full width of the background grid and its
         ' bounding cube.
-        GLU.gluPerspective(90, CDbl(sz.Width) / CDbl(sz.Height), 1, 65536)
+        GLU.gluPerspective(90, sz.Width / sz.Height, 1, 65536)
 
         GL.glMatrixMode(GL.GL_MODELVIEW)
-        GLU.glLoadIdentity()
+        GL.glLoadIdentity()
     End Sub
 
     Private Sub DrawLine3D(x1 As Single, y1 As Single, z1 As Single, x2 As Single, y2 As Single, z2 As Single, col As Color)
@@ -254,7 +254,7 @@ Public Class MapGLViewControl
 
         ' Initialize the model view matrix
         GL.glMatrixMode(GL.GL_MODELVIEW)
-        GLU.glLoadIdentity()
+        GL.glLoadIdentity()
         ' This camera sequence must stay identical to the one in glDraw, or picking reports
         ' surfaces other than those on screen.
         GL.glRotatef(-Me.CameraRotationV, 1.0F, 0.0F, 0.0F)
@@ -269,7 +269,7 @@ Public Class MapGLViewControl
         ' Render the level geometry with each surface index encoded as a color
         GL.glFrontFace(GL.GL_CCW)
         For Each poly As PylReader.Map.Polygon In Me.myForm.myMap.Polygons
-            Dim pind As Int32 = (poly.iSurf + 1)
+            Dim pind As Int32 = poly.iSurf + 1
             ' Encodes iSurf + 1 as a 24-bit RGB color so the black clear color reads back as
             ' -1, meaning no surface. For example, iSurf 300 gives 301, drawn as red 45, green
             ' 1, blue 0.
@@ -302,7 +302,7 @@ Public Class MapGLViewControl
 
         ' Initialize the model view matrix
         GL.glMatrixMode(GL.GL_MODELVIEW)
-        GLU.glLoadIdentity()
+        GL.glLoadIdentity()
         GL.glRotatef(-Me.CameraRotationV, 1.0F, 0.0F, 0.0F)
         GL.glRotatef(-Me.CameraRotationH, 0.0F, 1.0F, 0.0F)
         GL.glTranslatef(Me.CameraPosition.X, -Me.CameraPosition.Y, -Me.CameraPosition.Z)
@@ -319,7 +319,7 @@ Public Class MapGLViewControl
         ' Render the level geometry
         GL.glColor3f(1.0F, 1.0F, 1.0F)
         GL.glFrontFace(GL.GL_CCW)
-        GLU.glCallList(Me.LevelGeometryDisplayList)
+        GL.glCallList(Me.LevelGeometryDisplayList)
 
         ' Render entities
         GL.glDisable(GL.GL_TEXTURE_2D)
@@ -332,52 +332,36 @@ Public Class MapGLViewControl
             Select Case ent.Type
                 Case Entity.EType.Sope
                     GL.glColor3f(0.5F, 0.25F, 0.0F)
-                    Exit Select
                 Case Entity.EType.LevelManager
                     GL.glColor3f(1.0F, 1.0F, 0.0F)
-                    Exit Select
                 Case Entity.EType.Zone
                     GL.glColor3f(1.0F, 0.0F, 1.0F)
-                    Exit Select
                 Case Entity.EType.LEVEL_MUSIC_SOURCE
                     GL.glColor3f(1.0F, 0.5F, 1.0F)
-                    Exit Select
                 Case Entity.EType.LEVEL_SPEECH_SOURCE
                     GL.glColor3f(0.0F, 0.0F, 1.0F)
-                    Exit Select
                 Case Entity.EType.LEVEL_TIMER
                     GL.glColor3f(0.5F, 0.5F, 1.0F)
-                    Exit Select
                 Case Entity.EType.Door
                     GL.glColor3f(1.0F, 1.0F, 1.0F)
-                    Exit Select
                 Case Entity.EType.Bulb
                     GL.glColor3f(0.75F, 0.75F, 0.75F)
-                    Exit Select
                 Case Entity.EType.Trash
                     GL.glColor3f(0.0F, 1.0F, 1.0F)
-                    Exit Select
                 Case Entity.EType.Switch
                     GL.glColor3f(0.972549F, 0.7882353F, 0.654902F)
-                    Exit Select
                 Case Entity.EType.QILF
                     GL.glColor3f(0.0F, 0.5F, 0.0F)
-                    Exit Select
                 Case Entity.EType.Elevator
                     GL.glColor3f(0.0F, 0.0F, 0.0F)
-                    Exit Select
                 Case Entity.EType.Scene
                     GL.glColor3f(0.5F, 0.75F, 1.0F)
-                    Exit Select
                 Case Entity.EType.Steam
                     GL.glColor3f(0.0F, 1.0F, 0.0F)
-                    Exit Select
                 Case Entity.EType.Part
                     GL.glColor3f(0.5F, 0.5F, 0.0F)
-                    Exit Select
                 Case Entity.EType.Rod
                     GL.glColor3f(0.0F, 1.0F, 0.5F)
-                    Exit Select
             End Select
 
             ' The push and pop keep each entity's translation from accumulating onto the next.

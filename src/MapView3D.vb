@@ -221,7 +221,7 @@ Public Class MapView3D
 
     Private Sub UpdateView()
         ' The GL view exists only after Shown, so earlier calls draw nothing.
-        If Me.myGLView Is Nothing = False Then
+        If Me.myGLView IsNot Nothing Then
             Me.myGLView.glDraw()
             Me.myGLView.Refresh()
         End If
@@ -233,20 +233,20 @@ Public Class MapView3D
         ' Nearest by straight-line distance, and on a tie the earlier entity wins. With no
         ' entities the text box keeps its old text and Apply is disabled.
         For Each ent As Entity In Me.myEntities.t
-            Dim l As Single = CSng((ent.Location - Me.myGLView.CameraPosition).Length)
+            Dim l As Single = (ent.Location - Me.myGLView.CameraPosition).Length
             If l < closestLength Then
                 closestLength = l
                 closest = ent
             End If
         Next
 
-        If closest Is Nothing = False Then
+        If closest IsNot Nothing Then
             Me.tbEntity.Text = closest.ToString
         End If
         ' Apply replaces whichever entity is stored here.
         curEntity = closest
 
-        btnApplyEntity.Enabled = curEntity Is Nothing = False
+        btnApplyEntity.Enabled = curEntity IsNot Nothing
     End Sub
 
     ''' <summary>
@@ -275,7 +275,7 @@ Public Class MapView3D
     End Sub
 
     Private Sub MapView3D_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If myGLView Is Nothing = False Then
+        If myGLView IsNot Nothing Then
             myGLView.Dispose()
         End If
     End Sub
@@ -315,13 +315,10 @@ Public Class MapView3D
             nodes.Add(typeEnums(i), Me.tvEntities.Nodes.Add(typeNames(i)))
         Next
         For Each ent As Entity In Me.myEntities.t
-            With ent
-
-                ' Every entity's Type must be a defined EType value, or the dictionary lookup
-                ' throws.
-                Dim node As TreeNode = nodes(CInt(ent.Type)).Nodes.Add(ent.LongName2)
-                node.Tag = ent
-            End With
+            ' Every entity's Type must be a defined EType value, or the dictionary lookup
+            ' throws.
+            Dim node As TreeNode = nodes(CInt(ent.Type)).Nodes.Add(ent.LongName2)
+            node.Tag = ent
         Next
         For Each node As TreeNode In tvEntities.Nodes
             With node
@@ -347,10 +344,9 @@ Public Class MapView3D
             IO.Directory.CreateDirectory(dir)
             'Export textures
             For Each kvp As KeyValuePair(Of Integer, MapGLViewControl.TextureInfo) In Me.myGLView.Textures
-                Dim tex As MapGLViewControl.TextureInfo = kvp.Value
                 ' Files are named by texture id, which is the material name used by plain textured
                 ' faces.
-                tex.Bitmap.Save(IO.Path.Combine(dir, kvp.Key & ".PNG"))
+                kvp.Value.Bitmap.Save(IO.Path.Combine(dir, kvp.Key & ".PNG"))
             Next
 
             'Export alpha-textures
@@ -358,11 +354,11 @@ Public Class MapView3D
                 If s.Texture <> -1 And s.AlphaTexture <> -1 Then
                     ' This name must match the "usemtl" names in the OBJ files and the Skin names
                     ' in the T3D.
-                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & CInt(s.Texture) & "_" & CInt(s.AlphaTexture) & ".PNG")
+                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & s.Texture & "_" & s.AlphaTexture & ".PNG")
                     ' A combination already on disk is not written again, so surfaces sharing a
                     ' texture pair produce one file.
                     If IO.File.Exists(combName) = False Then
-                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.Texture)).Bitmap, Me.myGLView.Textures(CInt(s.AlphaTexture)).Bitmap)
+                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(s.Texture).Bitmap, Me.myGLView.Textures(s.AlphaTexture).Bitmap)
                             comb.Save(combName)
                         End Using
                     End If
@@ -371,9 +367,9 @@ Public Class MapView3D
 
                 'Combine its "Broken wall" variant
                 If s.BrokenTexture <> -1 And s.BrokenAlphaTexture <> -1 Then
-                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & CInt(s.BrokenTexture) & "_" & CInt(s.BrokenAlphaTexture) & ".PNG")
+                    Dim combName As String = IO.Path.Combine(dir, "Alpha_" & s.BrokenTexture & "_" & s.BrokenAlphaTexture & ".PNG")
                     If IO.File.Exists(combName) = False Then
-                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(CInt(s.BrokenTexture)).Bitmap, Me.myGLView.Textures(CInt(s.BrokenAlphaTexture)).Bitmap)
+                        Using comb As Bitmap = CombineTextureWithAlpha(Me.myGLView.Textures(s.BrokenTexture).Bitmap, Me.myGLView.Textures(s.BrokenAlphaTexture).Bitmap)
                             comb.Save(combName)
                         End Using
                     End If
@@ -496,7 +492,7 @@ Public Class MapView3D
             ' Untextured polygons, when included, get the material name "-1".
             Dim matName As String = CType(surf.Texture, String)
             If surf.Texture <> -1 And surf.AlphaTexture <> -1 Then
-                matName = "Alpha_" & CInt(surf.Texture) & "_" & CInt(surf.AlphaTexture)
+                matName = "Alpha_" & surf.Texture & "_" & surf.AlphaTexture
             End If
 
             If faceGroups.ContainsKey(matName) = False Then
@@ -513,7 +509,7 @@ Public Class MapView3D
             ' groups give _part0, _part1 and _part2 with 40, 40 and 20 groups.
             If z Mod objectsPerFile = 0 Then
                 Dim fn As String = IO.Path.Combine(IO.Path.GetDirectoryName(file), IO.Path.GetFileNameWithoutExtension(file)) & "_part" & z \ objectsPerFile & IO.Path.GetExtension(file)
-                If w Is Nothing = False Then
+                If w IsNot Nothing Then
                     w.Close()
                 End If
                 w = New System.IO.StreamWriter(fn)
@@ -521,7 +517,7 @@ Public Class MapView3D
                 w.WriteLine(vertString)
             End If
             ' Group names restart at Group0 in each part file.
-            w.WriteLine("g " & "Group" & (z Mod objectsPerFile))
+            w.WriteLine("g Group" & (z Mod objectsPerFile))
             w.WriteLine("usemtl " & kvp.Key)
             For Each outFace As OBJFace In kvp.Value
                 w.Write("f")
@@ -533,7 +529,7 @@ Public Class MapView3D
             Next
             z += 1
         Next
-        If w Is Nothing = False Then
+        If w IsNot Nothing Then
             w.Close()
         End If
     End Sub
@@ -587,10 +583,10 @@ Public Class MapView3D
                 Next
             Next
 
-            w.WriteLine("g " & "Group" & 0)
+            w.WriteLine("g Group0")
             Dim matName As String = CType(surf.Texture, String)
             If surf.Texture <> -1 And surf.AlphaTexture <> -1 Then
-                matName = "Alpha_" & CInt(surf.Texture) & "_" & CInt(surf.AlphaTexture)
+                matName = "Alpha_" & surf.Texture & "_" & surf.AlphaTexture
             End If
             w.WriteLine("usemtl " & matName)
 
@@ -688,14 +684,14 @@ Public Class MapView3D
                         'Switches mostly appear to be wall switches (gate openers, turn on/off machinery etc.). Exception: Only level 1 has triggers that launch ceiling elevators in the back room.
 
                         w.WriteLine(vbTab & "Begin Actor Class=Trigger Name=Trigger0")
-                        w.WriteLine(vbTab & vbTab & "Location=" & (ToUnreal(ent.Location)).ToUnrealString)
+                        w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
                         w.WriteLine(vbTab & vbTab & "Message=""Pressed switch " & ent.LongName2 & """")
                         w.WriteLine(vbTab & "End Actor")
 
                     Case Entity.EType.Zone
                         Dim zoneEnt As Zone = DirectCast(ent, Zone)
                         For Each bound As Zone.Bound In zoneEnt.Bounds
-                            Dim min As Vector = (ToUnreal(bound.Min))
+                            Dim min As Vector = ToUnreal(bound.Min)
                             Dim max As Vector = ToUnreal(bound.Max)
                             'In Unreal, a zone is defined not by its minimum and maximum corner, but by its middle and two vectors away from it. Convert our data to this format.
                             If min.X > max.X Then Utils.Swap(min.X, max.X)
@@ -725,7 +721,7 @@ Public Class MapView3D
                         w.WriteLine(vbTab & vbTab & "BasePos=" & ToUnreal(ent.Location).ToUnrealString)
                         w.WriteLine(vbTab & vbTab & "CollisionRadius=32.0")
                         w.WriteLine(vbTab & vbTab & "CollisionHeight=32.0")
-                        w.WriteLine(vbTab & vbTab & "Mesh=Mesh'" & (DirectCast(ent, EntityWithMesh)).CHMName & "'")
+                        w.WriteLine(vbTab & vbTab & "Mesh=Mesh'" & DirectCast(ent, EntityWithMesh).CHMName & "'")
                         w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
                         w.WriteLine(vbTab & vbTab & "DrawType=DT_Mesh")
                         w.WriteLine(vbTab & vbTab & "bUseMeshCollision=True")
@@ -739,7 +735,7 @@ Public Class MapView3D
                 If TypeOf ent Is EntityWithMesh And ent.Type <> Entity.EType.Elevator And ent.Type <> Entity.EType.Door Then
                     w.WriteLine(vbTab & "Begin Actor Class=StaticMeshActor Name=StaticMeshActor0")
                     w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(ent.Location).ToUnrealString)
-                    w.WriteLine(vbTab & vbTab & "Mesh=Mesh'" & (DirectCast(ent, EntityWithMesh)).CHMName & "'")
+                    w.WriteLine(vbTab & vbTab & "Mesh=Mesh'" & DirectCast(ent, EntityWithMesh).CHMName & "'")
                     w.WriteLine(vbTab & "End Actor")
                 End If
 
@@ -770,7 +766,7 @@ Public Class MapView3D
                     w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal((min + max) / 2.0F).ToUnrealString)
                     ' Example: a ladder box 512 units along X gives a scale of 2 on that axis. ToUnreal
                     ' negates the Z extent that becomes Y.
-                    Dim main As Vector = ToUnreal(((max - min) / 256.0F))
+                    Dim main As Vector = ToUnreal((max - min) / 256.0F)
                     main.X = CType(Math.Max(0.125, main.X), Single)
                     main.Y = CType(Math.Max(0.125, -main.Y), Single)
                     w.WriteLine(vbTab & vbTab & "MainScale=(Scale=" & main.ToUnrealString & ",SheerAxis=SHEER_ZX)")
@@ -802,8 +798,8 @@ Public Class MapView3D
                     ' from the mesh, so the wall lands back in its place.
                     w.WriteLine(vbTab & vbTab & "Location=" & ToUnreal(avg).ToUnrealString)
                     w.WriteLine(vbTab & vbTab & "Mesh=Mesh'BreakableWall" & iSurf & "SM'")
-                    w.WriteLine(vbTab & vbTab & "Skin=Texture'Alpha_" & CInt(s.Texture) & "_" & CInt(s.AlphaTexture) & "'")
-                    w.WriteLine(vbTab & vbTab & "BrokenSkin=Texture'Alpha_" & CInt(s.BrokenTexture) & "_" & CInt(s.BrokenAlphaTexture) & "'")
+                    w.WriteLine(vbTab & vbTab & "Skin=Texture'Alpha_" & s.Texture & "_" & s.AlphaTexture & "'")
+                    w.WriteLine(vbTab & vbTab & "BrokenSkin=Texture'Alpha_" & s.BrokenTexture & "_" & s.BrokenAlphaTexture & "'")
                     w.WriteLine(vbTab & "End Actor")
                 End If
             Next
@@ -901,7 +897,7 @@ Public Class MapView3D
 
     Private Sub tvEntities_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvEntities.AfterSelect
         ' Type group nodes have no Tag, so selecting them does nothing.
-        If e.Node.Tag Is Nothing = False Then
+        If e.Node.Tag IsNot Nothing Then
             Dim ent As Entity = DirectCast(e.Node.Tag, Entity)
             ' After the jump the selected entity is at distance 0, so UpdateEntityInfo picks it
             ' unless another entity shares that location.

@@ -41,11 +41,11 @@ Public Class MeshGLViewControl
         If (Textures.ContainsKey(tex)) Then
             Textures(tex).Bind()
         Else
-            Dim NewTex As New OpenGLTexture2D(CType(tex.Bitmap, Bitmap), OpenGLTexture2D.Tex2DType.TGA)
+            Dim NewTex As New OpenGLTexture2D(tex.Bitmap, OpenGLTexture2D.Tex2DType.TGA)
             NewTex.Bind()
             ' Filters are set once, at creation; later Binds of the cached texture keep them.
-            glTexParameteri(GL_TEXTURE_2D, GL_TEXTURE_MIN_FILTER, CInt(GL_LINEAR_MIPMAP_LINEAR))
-            glTexParameteri(GL_TEXTURE_2D, GL_TEXTURE_MAG_FILTER, CInt(GL_LINEAR))
+            glTexParameteri(GL_TEXTURE_2D, GL_TEXTURE_MIN_FILTER, GL_LINEAR_MIPMAP_LINEAR)
+            glTexParameteri(GL_TEXTURE_2D, GL_TEXTURE_MAG_FILTER, GL_LINEAR)
             Textures.Add(tex, NewTex)
         End If
 
@@ -147,7 +147,7 @@ Public Class MeshGLViewControl
     ''' </summary>
     Private Shared Function CramUV(ByVal a As Single) As Single
         a = a * (255.0 / 256.0)
-        a = ((a) - Math.Floor(a)) * 256.0 / 255.0
+        a = (a - Math.Floor(a)) * 256.0 / 255.0
         Return a
 
     End Function
@@ -155,7 +155,7 @@ Public Class MeshGLViewControl
     Public Overrides Sub glDraw()
         glDisable(GL_BLEND)
         ' glClear honours the depth write mask, so writes are re-enabled before clearing.
-        glDepthMask(1)
+        glDepthMask(GL_TRUE)
         glClearColor(0.5F, 0.5F, 0.5F, 1.0F)
         glClear(GL_COLOR_BUFFER_BIT Or GL_DEPTH_BUFFER_BIT)
         glMatrixMode(GL_MODELVIEW)

@@ -204,7 +204,7 @@ Module UnModel
         Public Function ReadXYZ() As Vector
             Dim v As UInteger = Me.ReadUInt32
             Dim x, z, y As Single
-            x = ((v) And &H7FF) / 8.0
+            x = (v And &H7FF) / 8.0
             z = ((v >> 11) And &H7FF) / 8.0
             y = ((v >> 22) And &H3FF) / 4.0
             If z > 128 Then z -= 256
@@ -229,7 +229,7 @@ Module UnModel
             ' Convert.ToInt32 rounds to nearest, and the masks keep the low two's-complement bits
             ' so negative values round-trip. Example: X = -1 becomes -8 And &H7FF = 2040. Values
             ' outside the range wrap silently.
-            Me.Write(Convert.ToInt32(Convert.ToInt32((value.X * 8)) And &H7FF Or (Convert.ToInt32((value.Z * 8)) And &H7FF) << 11 Or (Convert.ToInt32((value.Y * 4)) And &H3FF) << 22))
+            Me.Write(Convert.ToInt32(value.X * 8) And &H7FF Or (Convert.ToInt32(value.Z * 8) And &H7FF) << 11 Or (Convert.ToInt32(value.Y * 4) And &H3FF) << 22)
         End Sub
     End Class
 

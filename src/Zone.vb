@@ -100,9 +100,8 @@ Friend Class Zone
 	''' Writes the fields in the same order ParseProps reads them.
 	''' </summary>
 	Protected Overrides Function ToStringInternal() As String
-		Dim Result As String = MyBase.ToStringInternal()
 		Dim Builder As New System.Text.StringBuilder()
-		Builder.Append(Result)
+		Builder.Append(MyBase.ToStringInternal())
 		Builder.AppendLine(Zero0)
 		Builder.AppendLine(Zero1)
 		Builder.AppendLine(Zero2)

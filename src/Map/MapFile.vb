@@ -115,7 +115,7 @@ Class MapFile
                 Surfaces(i).TextureU = Utils.ReadVector(r)
             Next
 
-            ArrayC = r.ReadBytes(numABytes * 1)
+            ArrayC = r.ReadBytes(numABytes)
 
             For i As Integer = 0 To numPolys - 1
                 Polygons(i).NumVerts = r.ReadByte
@@ -216,8 +216,8 @@ Class MapFile
                 w.Write(surf.Unknown1)
                 w.Write(surf.TextureWidth)
                 w.Write(surf.TextureHeight)
-                w.Write(CSng(surf.VClamp))
-                w.Write(CSng(surf.UClamp))
+                w.Write(surf.VClamp)
+                w.Write(surf.UClamp)
                 w.Write(surf.Texture)
                 w.Write(surf.BrokenTexture)
                 w.Write(surf.AlphaTexture)
@@ -230,12 +230,12 @@ Class MapFile
                 w.Write(CShort(surf.Origin.X))
                 w.Write(CShort(surf.Origin.Y))
                 w.Write(CShort(surf.Origin.Z))
-                w.Write(CSng(surf.TextureV.X))
-                w.Write(CSng(surf.TextureV.Y))
-                w.Write(CSng(surf.TextureV.Z))
-                w.Write(CSng(surf.TextureU.X))
-                w.Write(CSng(surf.TextureU.Y))
-                w.Write(CSng(surf.TextureU.Z))
+                w.Write(surf.TextureV.X)
+                w.Write(surf.TextureV.Y)
+                w.Write(surf.TextureV.Z)
+                w.Write(surf.TextureU.X)
+                w.Write(surf.TextureU.Y)
+                w.Write(surf.TextureU.Z)
             Next surf
 
             w.Write(ArrayC)
@@ -255,10 +255,10 @@ Class MapFile
             Next vertIndex
 
             For Each pl As Plane In Planes
-                w.Write(CSng(pl.Normal.X))
-                w.Write(CSng(pl.Normal.Y))
-                w.Write(CSng(pl.Normal.Z))
-                w.Write(CSng(pl.Distance))
+                w.Write(pl.Normal.X)
+                w.Write(pl.Normal.Y)
+                w.Write(pl.Normal.Z)
+                w.Write(pl.Distance)
             Next pl
 
             For Each vect As Vector In ArrayK
