@@ -26,8 +26,8 @@ Public Class CHMViewer
         Dim bone As CHMBone = myMesh.Bones(cmbBone.SelectedIndex)
 
         Dim str As String = "Textures:" & vbNewLine
-        For Each strs As String In bone.Textures
-            str &= """" & strs & """" & vbNewLine
+        For Each texture As String In bone.Textures
+            str &= """" & texture & """" & vbNewLine
         Next
 
         labTextures.Text = str

@@ -9,7 +9,7 @@ Public Class CHSViewer
         ShowDialog()
     End Sub
 
-    Private Sub tbFrame_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trbFrame.Scroll, nuXPan.ValueChanged, nuZoom.ValueChanged
+    Private Sub trbFrame_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trbFrame.Scroll, nuXPan.ValueChanged, nuZoom.ValueChanged
         Me.Refresh()
     End Sub
 
@@ -24,8 +24,8 @@ Public Class CHSViewer
         Dim fr As Integer = trbFrame.Value
         Try
             For Each b As CHSBone In myChs.Bones
-                Dim frme As CHSFrame = b.Frames(fr)
-                e.Graphics.FillEllipse(Brushes.Black, frme.Position.X * zoom, frme.Position.Y * zoom, 4, 4)
+                Dim frame As CHSFrame = b.Frames(fr)
+                e.Graphics.FillEllipse(Brushes.Black, frame.Position.X * zoom, frame.Position.Y * zoom, 4, 4)
             Next
         Catch ex As Exception
         End Try

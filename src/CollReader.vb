@@ -74,14 +74,14 @@ Public Class CollReader
                     Case PylAsset.AssetType.CHTTextureSet
                         ' A texture set becomes a folder named after the asset, holding one PNG
                         ' per texture, each checked to stay inside that folder.
-                        Dim header As String = IO.Path.Combine(outDir, Asset.Name)
-                        IO.Directory.CreateDirectory(header)
-                        For Each CHTTexture As CHTTexture In Asset.ToCHTTextureSet()
-                            Dim texFile As String = IO.Path.Combine(header, CHTTexture.Name & ".png")
-                            If IsInsideFolder(header, texFile) Then
-                                CHTTexture.Bitmap.Save(texFile)
+                        Dim setFolder As String = IO.Path.Combine(outDir, Asset.Name)
+                        IO.Directory.CreateDirectory(setFolder)
+                        For Each texture As CHTTexture In Asset.ToCHTTextureSet()
+                            Dim texFile As String = IO.Path.Combine(setFolder, texture.Name & ".png")
+                            If IsInsideFolder(setFolder, texFile) Then
+                                texture.Bitmap.Save(texFile)
                             End If
-                            CHTTexture.Bitmap.Dispose()
+                            texture.Bitmap.Dispose()
                         Next
                     Case Else
                         IO.File.WriteAllBytes(outFile, Asset.Data)

@@ -1,15 +1,15 @@
 ''' <summary>
-''' Entity list for one file. t keeps the order of the file, and Save writes it back in that order.
+''' Entity list for one file. Items keeps the order of the file, and Save writes it back in that order.
 ''' </summary>
 Friend Class Entities
-	Public t As List(Of Entity)
+	Public Items As List(Of Entity)
 
 	Public Sub New()
-		t = New List(Of Entity)()
+		Items = New List(Of Entity)()
 	End Sub
 
 	Public Sub New(ByVal file As String)
-		t = New List(Of Entity)()
+		Items = New List(Of Entity)()
 		Dim EntityTexts As New List(Of System.Text.StringBuilder)()
 		Using R As New System.IO.StreamReader(file, System.Text.Encoding.GetEncoding(1250))
 			Do Until R.EndOfStream
@@ -33,15 +33,15 @@ Friend Class Entities
 				If Not Text.EndsWith("-1") Then Throw New System.IO.InvalidDataException()
 				Text = Text.Substring(0, Text.Length - 2)
 			End If
-			Me.t.Add(Entity.FromString(Text))
+			Me.Items.Add(Entity.FromString(Text))
 		Next I
 	End Sub
 
 	Public Sub Save(ByVal file As String)
 		' FileMode.Create replaces any existing file of that name.
 		Using W As New System.IO.StreamWriter(New System.IO.FileStream(file, System.IO.FileMode.Create, System.IO.FileAccess.Write), System.Text.Encoding.GetEncoding(1250))
-			For I As Integer = 0 To Me.t.Count - 1
-				W.WriteLine(Me.t(I).ToString())
+			For I As Integer = 0 To Me.Items.Count - 1
+				W.WriteLine(Me.Items(I).ToString())
 			Next I
 			W.Write("-1")
 		End Using

@@ -5,7 +5,7 @@ Public Class EntitiesView
         myEntities = New Entities(file)
         lvEntities.BeginUpdate()
         lvEntities.Items.Clear()
-        For Each E As Entity In myEntities.t
+        For Each E As Entity In myEntities.Items
             Dim li As ListViewItem = lvEntities.Items.Add(E.TypeName)
             ' Subitems must follow the designer's column order, where Location is fourth.
             li.SubItems.Add(E.Type) : li.SubItems.Add(E.Tag)
@@ -21,8 +21,8 @@ Public Class EntitiesView
     Private Sub lvEntities_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvEntities.SelectedIndexChanged
         ' MultiSelect is off, so any other count means nothing is selected.
         If lvEntities.SelectedItems.Count = 1 Then
-            ' The selected index goes straight into t, so list items must stay in t's order.
-            Dim ent As Entity = myEntities.t(lvEntities.SelectedIndices(0))
+            ' The selected index goes straight into Items, so list items must stay in its order.
+            Dim ent As Entity = myEntities.Items(lvEntities.SelectedIndices(0))
             Dim txt As String = ent.Unknown2.ToString & vbNewLine & _
                 ent.Unknown3 & " " & ent.Unknown4 & vbNewLine & _
                 ent.Unknown5.ToString & vbNewLine & _

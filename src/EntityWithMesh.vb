@@ -29,11 +29,11 @@ Friend Class EntityWithMesh
         ' of this block.
         MyBase.ParseProps(r)
 
-        Dim parts As String
+        Dim line As String
         ''XAttachPoint YAttachPoint ObjectTag (always zero)
-        parts = r.ReadLine()
+        line = r.ReadLine()
         ' Fields are split on single spaces, so two spaces in a row would shift every field.
-        Dim split = parts.Split(" "C)
+        Dim split = line.Split(" "C)
         ' These two fields are written back with NumToStr2. Keep that pairing when changing either
         ' side.
         Unknown21 = StrToNum(split(0))
@@ -42,10 +42,10 @@ Friend Class EntityWithMesh
         Unknown22 = r.ReadLine()
         Unknown23 = r.ReadLine()
         Unknown24 = r.ReadLine()
-        parts = r.ReadLine()
+        line = r.ReadLine()
         ' The three names are joined with spaces when written, so a name that contains a space
         ' would not read back.
-        split = parts.Split(" "c)
+        split = line.Split(" "c)
         CHMName = split(0)
         CHSName = split(1)
         CHTName = split(2)

@@ -16,15 +16,15 @@ Public Class MainForm
         If IO.Path.GetExtension(file).ToUpper(System.Globalization.CultureInfo.InvariantCulture) = ".ENT" Then
             EntitiesView.OpenFor(file)
         Else
-            Dim bdd As Boolean = False
+            Dim isLevel As Boolean = False
             ' A file shorter than four bytes makes ReadUInt32 throw. The reader closes before any
             ' viewer opens the file.
-            Using bw As New IO.BinaryReader(New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read))
-                If bw.ReadUInt32 = 77 Then bdd = True
+            Using reader As New IO.BinaryReader(New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read))
+                If reader.ReadUInt32 = 77 Then isLevel = True
             End Using
-            If bdd And Control.ModifierKeys = Keys.Shift Then
+            If isLevel And Control.ModifierKeys = Keys.Shift Then
                 MapAnalyzer.OpenFor(file)
-            ElseIf bdd Then
+            ElseIf isLevel Then
                 MapView3D.OpenFor(file)
             Else
                 CollReader.OpenFor(file)

@@ -72,7 +72,7 @@ Public Class MapAnalyzer
 
         lvCells.EndUpdate()
 
-        Dim max_iLastPolyExcl As Integer = 0
+        Dim max_iFirstPoly As Integer = 0
         Dim max_iVertIndices As Integer = 0
         Dim max_iC As Integer = 0
         Dim max_cellX As Integer = 0
@@ -100,7 +100,7 @@ Public Class MapAnalyzer
         Next
 
         For Each cell In curFile.Cells
-            max_iLastPolyExcl = Math.Max(max_iLastPolyExcl, cell.iFirstPoly)
+            max_iFirstPoly = Math.Max(max_iFirstPoly, cell.iFirstPoly)
             max_cellX = Math.Max(max_cellX, cell.CellX)
             max_cellY = Math.Max(max_cellY, cell.CellY)
             max_cellZ = Math.Max(max_cellZ, cell.CellZ)
@@ -125,7 +125,7 @@ Public Class MapAnalyzer
             "          NumL: " & curFile.ArrayL.Length & vbCrLf & _
             "     max_iSurf: " & max_iSurf & vbCrLf & _
             "   NumSurfaces: " & curFile.Surfaces.Length & vbCrLf & _
-            "max_iFirstPoly: " & max_iLastPolyExcl & vbCrLf & _
+            "max_iFirstPoly: " & max_iFirstPoly & vbCrLf & _
             "      NumPolys: " & curFile.Polygons.Length & vbCrLf & _
             "     max_cellX: " & max_cellX & vbCrLf & _
             "     NumCellsX: " & curFile.NumCellsX & vbCrLf & _
@@ -144,7 +144,7 @@ Public Class MapAnalyzer
         nuCellY.Value = 0
         nuCellZ.Value = 0
         ' The values were already 0, which raises no ValueChanged, so cell (0, 0, 0) is listed here.
-        nuCellX_ValueChanged(Nothing, Nothing)
+        nuCell_ValueChanged(Nothing, Nothing)
         Me.Text = file & " - Pył Reader"
         ' Blocks until the user closes the form.
         ShowDialog()
@@ -181,12 +181,12 @@ Public Class MapAnalyzer
 
     Private Sub pPolycount_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pPolycount.Paint
         Dim br As SolidBrush = New SolidBrush(Color.Blue)
-        Dim cell As Integer = nuCellY.Value
+        Dim layer As Integer = nuCellY.Value
 
         For Each tCell In curFile.Cells
             ' Cells with no polygons are left blank. X runs across the panel and Z runs down it,
             ' for the layer chosen in nuCellY.
-            If tCell.CellY = cell And tCell.NumPolys > 0 Then
+            If tCell.CellY = layer And tCell.NumPolys > 0 Then
                 ' Alpha is twice the polygon count, capped at 255, so 40 polygons give 80 and 128
                 ' or more draw fully opaque.
                 br.Color = Color.FromArgb(Math.Min(255, tCell.NumPolys * 2), 0, 0, 255)
@@ -198,14 +198,14 @@ Public Class MapAnalyzer
         br.Dispose()
     End Sub
 
-    Private Sub nuPolycountY_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nuCellY.ValueChanged
+    Private Sub nuCellY_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nuCellY.ValueChanged
         pPolycount.Refresh()
     End Sub
 
     ''' <summary>
     ''' Also handles nuCellY, so a layer change both repaints the grid and refreshes this list.
     ''' </summary>
-    Private Sub nuCellX_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nuCellX.ValueChanged, nuCellY.ValueChanged, nuCellZ.ValueChanged
+    Private Sub nuCell_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nuCellX.ValueChanged, nuCellY.ValueChanged, nuCellZ.ValueChanged
         Dim xx As Integer = nuCellX.Value
         Dim yy As Integer = nuCellY.Value
         Dim zz As Integer = nuCellZ.Value

@@ -52,14 +52,14 @@ Public Class MapGLViewControl
     Private Function GetTexturesFile() As String
         ' Prefers a .GFX file named after the map, then MAP.GFX in the same folder, and
         ' returns an empty string if neither exists.
-        Dim x As String = Path.ChangeExtension(Me.myForm.myMapPath, ".GFX")
-        Dim y As String
-        If File.Exists(x) Then
-            Return x
+        Dim levelTextures As String = Path.ChangeExtension(Me.myForm.myMapPath, ".GFX")
+        Dim mapTextures As String
+        If File.Exists(levelTextures) Then
+            Return levelTextures
         Else
-            y = Path.GetDirectoryName(Me.myForm.myMapPath) + "\MAP.GFX"
-            If File.Exists(y) Then
-                Return y
+            mapTextures = Path.GetDirectoryName(Me.myForm.myMapPath) + "\MAP.GFX"
+            If File.Exists(mapTextures) Then
+                Return mapTextures
             End If
         End If
         Return ""
@@ -327,7 +327,7 @@ Public Class MapGLViewControl
         ' outer faces from being culled.
         GL.glFrontFace(GL.GL_CW)
 
-        For Each ent As Entity In Me.myForm.myEntities.t
+        For Each ent As Entity In Me.myForm.myEntities.Items
             ' Entity types not listed keep whatever color was set last.
             Select Case ent.Type
                 Case Entity.EType.Sope

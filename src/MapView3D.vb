@@ -232,7 +232,7 @@ Public Class MapView3D
         Dim closestLength As Single = Single.PositiveInfinity
         ' Nearest by straight-line distance, and on a tie the earlier entity wins. With no
         ' entities the text box keeps its old text and Apply is disabled.
-        For Each ent As Entity In Me.myEntities.t
+        For Each ent As Entity In Me.myEntities.Items
             Dim l As Single = (ent.Location - Me.myGLView.CameraPosition).Length
             If l < closestLength Then
                 closestLength = l
@@ -253,7 +253,7 @@ Public Class MapView3D
     ''' Both MouseUp handlers run on each release. A pick counts only for a left click whose
     ''' position has not changed since MouseDown, so any drag is ignored.
     ''' </summary>
-    Private Sub myGLView_MouseUp2(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myGLView.MouseUp
+    Private Sub myGLView_MouseUpPick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles myGLView.MouseUp
         Dim clickPoint As Point = Me.myGLView.PointToClient(Windows.Forms.Control.MousePosition)
 
         If e.X = Me.InitialMouseX And e.Y = Me.InitialMouseY And e.Button = MouseButtons.Left Then
@@ -295,7 +295,7 @@ Public Class MapView3D
 
         ' The camera starts at the first Sope entity, or at the GL view's default position when
         ' there is none.
-        For Each ent As Entity In Me.myEntities.t
+        For Each ent As Entity In Me.myEntities.Items
             If ent.Type = Entity.EType.Sope Then
                 myGLView.CameraPosition = ent.Location
                 Exit For
@@ -314,7 +314,7 @@ Public Class MapView3D
         For i = 0 To typeNames.Length - 1
             nodes.Add(typeEnums(i), Me.tvEntities.Nodes.Add(typeNames(i)))
         Next
-        For Each ent As Entity In Me.myEntities.t
+        For Each ent As Entity In Me.myEntities.Items
             ' Every entity's Type must be a defined EType value, or the dictionary lookup
             ' throws.
             Dim node As TreeNode = nodes(CInt(ent.Type)).Nodes.Add(ent.LongName2)
@@ -377,12 +377,12 @@ Public Class MapView3D
             Next
 
             'For surfaces that are used by breakable walls, export their individual geometry
-            For img = 0 To Me.myMap.Surfaces.Length - 1
-                Dim s As Map.Surface = Me.myMap.Surfaces(img)
+            For iSurf = 0 To Me.myMap.Surfaces.Length - 1
+                Dim s As Map.Surface = Me.myMap.Surfaces(iSurf)
                 If s.IsBreakable Then
                     ' The name must match the Mesh reference written by ExportT3D for the same
                     ' surface index.
-                    ExportOneSurfOBJ(dir & "\BreakableWall" & img & "SM.obj", img)
+                    ExportOneSurfOBJ(dir & "\BreakableWall" & iSurf & "SM.obj", iSurf)
                 End If
             Next
 
@@ -501,14 +501,14 @@ Public Class MapView3D
             faceGroups(matName).Add(obj)
         Next
 
-        Dim z As Integer = 0
+        Dim iGroup As Integer = 0
         Dim w As IO.StreamWriter = Nothing
         For Each kvp As KeyValuePair(Of String, List(Of OBJFace)) In faceGroups
             ' A new file starts every 40 material groups, and each file repeats the full "v" and
             ' "vt" list, so the absolute 1-based indices in its "f" lines stay valid. Example: 100
             ' groups give _part0, _part1 and _part2 with 40, 40 and 20 groups.
-            If z Mod objectsPerFile = 0 Then
-                Dim fn As String = IO.Path.Combine(IO.Path.GetDirectoryName(file), IO.Path.GetFileNameWithoutExtension(file)) & "_part" & z \ objectsPerFile & IO.Path.GetExtension(file)
+            If iGroup Mod objectsPerFile = 0 Then
+                Dim fn As String = IO.Path.Combine(IO.Path.GetDirectoryName(file), IO.Path.GetFileNameWithoutExtension(file)) & "_part" & iGroup \ objectsPerFile & IO.Path.GetExtension(file)
                 If w IsNot Nothing Then
                     w.Close()
                 End If
@@ -517,7 +517,7 @@ Public Class MapView3D
                 w.WriteLine(vertString)
             End If
             ' Group names restart at Group0 in each part file.
-            w.WriteLine("g Group" & (z Mod objectsPerFile))
+            w.WriteLine("g Group" & (iGroup Mod objectsPerFile))
             w.WriteLine("usemtl " & kvp.Key)
             For Each outFace As OBJFace In kvp.Value
                 w.Write("f")
@@ -527,7 +527,7 @@ Public Class MapView3D
                 Next
                 w.WriteLine()
             Next
-            z += 1
+            iGroup += 1
         Next
         If w IsNot Nothing Then
             w.Close()
@@ -621,7 +621,7 @@ Public Class MapView3D
 
             'Export entities
             Dim iEnt As Integer = 0
-            For Each ent As Entity In myEntities.t
+            For Each ent As Entity In myEntities.Items
                 Select Case ent.Type
                     Case Entity.EType.Sope
                         w.WriteLine(vbTab & "Begin Actor Class=PlayerStart Name=PlayerStart0")
@@ -875,10 +875,10 @@ Public Class MapView3D
         ' The index is read before curEntity is replaced, since the parsed object is a new
         ' instance that is not in the list. If parsing throws, the list and curEntity are
         ' unchanged.
-        Dim i As Integer = myEntities.t.IndexOf(curEntity)
+        Dim i As Integer = myEntities.Items.IndexOf(curEntity)
         Try
             curEntity = Entity.FromString(tbEntity.Text)
-            myEntities.t(i) = curEntity
+            myEntities.Items(i) = curEntity
         Catch ex As Exception
             MessageBox.Show("Invalid format. Details:" & vbNewLine & vbNewLine & ex.ToString, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

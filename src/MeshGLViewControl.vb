@@ -92,11 +92,11 @@ Public Class MeshGLViewControl
     Private Sub DrawBone(ByVal bone As CHMBone)
 
         Dim BoneTexname As String
-        Dim draw As Boolean = myForm.cmbIncludeUntexturedPolys.Checked
+        Dim includeUntextured As Boolean = myForm.cbIncludeUntexturedPolys.Checked
         Dim SimUnreal As Boolean = myForm.cbSimulateUnreal.Checked
         For Each p As CHMPoly In bone.Polys
             BoneTexname = bone.Textures(p.iTexture)
-            If (BoneTexname = "" And draw = False) Then
+            If (BoneTexname = "" And includeUntextured = False) Then
                 Continue For
             End If
             ' A name with no match gives Nothing, and the polygon is then drawn with texture 0

@@ -33,7 +33,7 @@ Partial Class MeshView3D
         Me.labNumFrames = New System.Windows.Forms.Label
         Me.btnExportCurrentFrame = New System.Windows.Forms.Button
         Me.ExportOBJDlg = New System.Windows.Forms.SaveFileDialog
-        Me.cmbIncludeUntexturedPolys = New System.Windows.Forms.CheckBox
+        Me.cbIncludeUntexturedPolys = New System.Windows.Forms.CheckBox
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.cbSimulateUnreal = New System.Windows.Forms.CheckBox
         Me.btnExportEntireMesh = New System.Windows.Forms.Button
@@ -123,17 +123,17 @@ Partial Class MeshView3D
         '
         Me.ExportOBJDlg.Filter = "Wavefront OBJ|*.obj"
         '
-        'cmbIncludeUntexturedPolys
+        'cbIncludeUntexturedPolys
         '
-        Me.cmbIncludeUntexturedPolys.AutoSize = True
-        Me.cmbIncludeUntexturedPolys.Location = New System.Drawing.Point(267, 46)
-        Me.cmbIncludeUntexturedPolys.Name = "cmbIncludeUntexturedPolys"
-        Me.cmbIncludeUntexturedPolys.Size = New System.Drawing.Size(141, 17)
-        Me.cmbIncludeUntexturedPolys.TabIndex = 5
-        Me.cmbIncludeUntexturedPolys.Text = "Include untextured polys"
-        Me.ToolTip1.SetToolTip(Me.cmbIncludeUntexturedPolys, "Affects viewing and exporting." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Untextured polygons have usually been seen in ""dummy"" bones t" & _
+        Me.cbIncludeUntexturedPolys.AutoSize = True
+        Me.cbIncludeUntexturedPolys.Location = New System.Drawing.Point(267, 46)
+        Me.cbIncludeUntexturedPolys.Name = "cbIncludeUntexturedPolys"
+        Me.cbIncludeUntexturedPolys.Size = New System.Drawing.Size(141, 17)
+        Me.cbIncludeUntexturedPolys.TabIndex = 5
+        Me.cbIncludeUntexturedPolys.Text = "Include untextured polys"
+        Me.ToolTip1.SetToolTip(Me.cbIncludeUntexturedPolys, "Affects viewing and exporting." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Untextured polygons have usually been seen in ""dummy"" bones t" & _
                 "hat are probably used for attachments.")
-        Me.cmbIncludeUntexturedPolys.UseVisualStyleBackColor = True
+        Me.cbIncludeUntexturedPolys.UseVisualStyleBackColor = True
         '
         'cbSimulateUnreal
         '
@@ -182,7 +182,7 @@ Partial Class MeshView3D
         Me.Controls.Add(Me.cbSimulateUnreal)
         Me.Controls.Add(Me.btnExportUnreal3d)
         Me.Controls.Add(Me.btnExportEntireMesh)
-        Me.Controls.Add(Me.cmbIncludeUntexturedPolys)
+        Me.Controls.Add(Me.cbIncludeUntexturedPolys)
         Me.Controls.Add(Me.btnExportCurrentFrame)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.labNumFrames)
@@ -208,7 +208,7 @@ Partial Class MeshView3D
     Friend WithEvents labNumFrames As System.Windows.Forms.Label
     Friend WithEvents btnExportCurrentFrame As System.Windows.Forms.Button
     Friend WithEvents ExportOBJDlg As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents cmbIncludeUntexturedPolys As System.Windows.Forms.CheckBox
+    Friend WithEvents cbIncludeUntexturedPolys As System.Windows.Forms.CheckBox
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents btnExportEntireMesh As System.Windows.Forms.Button
     Friend WithEvents ExportEntirelyDlg As System.Windows.Forms.FolderBrowserDialog

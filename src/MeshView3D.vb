@@ -263,7 +263,7 @@ Public Class MeshView3D
     UpdateView()
   End Sub
 
-  Private Sub cmbIncludeUntexturedPolys_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIncludeUntexturedPolys.CheckedChanged
+  Private Sub cmbIncludeUntexturedPolys_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbIncludeUntexturedPolys.CheckedChanged
     UpdateView()
   End Sub
 
@@ -277,7 +277,7 @@ Public Class MeshView3D
     Dim frame As Integer = trbFrame.Value
     ExportOBJDlg.FileName = MyName & "_" & frame
     If ExportOBJDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-      ExportOBJFrame(ExportOBJDlg.FileName, MyMesh, MyAnim, MyTextures, frame, cmbIncludeUntexturedPolys.Checked)
+      ExportOBJFrame(ExportOBJDlg.FileName, MyMesh, MyAnim, MyTextures, frame, cbIncludeUntexturedPolys.Checked)
     End If
   End Sub
 
@@ -290,7 +290,7 @@ Public Class MeshView3D
       tex.Bitmap.Save(IO.Path.Combine(basepath, tex.Name & ".png"))
     Next
 
-    Dim IncludeUntextured As Boolean = cmbIncludeUntexturedPolys.Checked
+    Dim IncludeUntextured As Boolean = cbIncludeUntexturedPolys.Checked
     ' As in OpenFor, bone 0 decides how many frames are exported.
     For n As Integer = 0 To MyAnim.Bones(0).Frames.Count - 1
       ExportOBJFrame(basepath & "\" & MyName & "_" & n & ".OBJ", MyMesh, MyAnim, MyTextures, n, IncludeUntextured)
@@ -337,13 +337,13 @@ Public Class MeshView3D
             ' iTexture indexes this bone's own texture name list; an empty name marks an
             ' untextured poly.
             Dim texName As String = mbone.Textures(ply.iTexture)
-            Dim itex As CHTTexture = textures.Find(Function(x) x.Name = texName)
-            If Not itex Is Nothing Then
+            Dim texture As CHTTexture = textures.Find(Function(x) x.Name = texName)
+            If Not texture Is Nothing Then
               ' UV values are divided by the texture size and by 256. Example: U = 16384 on a
               ' 128-wide texture gives 16384 / 128 / 256 = 0.5. If no texture matches the name,
               ' only the division by 256 applies.
-              uScale = 1 / itex.Bitmap.Width / 256
-              vScale = 1 / itex.Bitmap.Height / 256
+              uScale = 1 / texture.Bitmap.Width / 256
+              vScale = 1 / texture.Bitmap.Height / 256
             End If
             ' 1 - v flips the vertical axis, because OBJ texture space has v = 0 at the bottom.
             .WriteLine("vt " & Utils.NumToStr(ply.U1 * uScale) & " " & Utils.NumToStr(1 - ply.V1 * vScale))
@@ -390,7 +390,7 @@ Public Class MeshView3D
 
   Private Sub btnExportUnreal3d_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     If ExportUnrealDlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
-    ExportUnreal3d(ExportUnrealDlg.SelectedPath, MyName, MyMesh, MyAnim, MyTextures, cmbIncludeUntexturedPolys.Checked)
+    ExportUnreal3d(ExportUnrealDlg.SelectedPath, MyName, MyMesh, MyAnim, MyTextures, cbIncludeUntexturedPolys.Checked)
   End Sub
 
   ''' <summary>

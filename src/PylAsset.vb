@@ -92,15 +92,15 @@ Class PylAsset
             Dim bodyStart As Long = f.BaseStream.Position
             Dim width As Integer = 0 ' We determine this bmp's width by exploring first
             For y As Integer = 0 To Height - 1
-                Dim lines As Integer = f.ReadInt32()
-                For line As Integer = 0 To lines - 1
-                    Dim internalY As Integer = f.ReadInt32()
-                    Dim internalX As Integer = f.ReadInt32()
-                    If internalY < 0 OrElse internalX < 0 Then Throw New InvalidDataException()
-                    width = Math.Max(width, internalX + internalY)
+                Dim runs As Integer = f.ReadInt32()
+                For run As Integer = 0 To runs - 1
+                    Dim runLength As Integer = f.ReadInt32()
+                    Dim startX As Integer = f.ReadInt32()
+                    If runLength < 0 OrElse startX < 0 Then Throw New InvalidDataException()
+                    width = Math.Max(width, startX + runLength)
                     ' Skip through the data
-                    f.BaseStream.Position += internalY * 2
-                Next line
+                    f.BaseStream.Position += runLength * 2
+                Next run
             Next y
 
             Dim pic As New Bitmap(width, Height)
@@ -109,14 +109,14 @@ Class PylAsset
             f.BaseStream.Position = bodyStart
 
             For y As Integer = 0 To Height - 1
-                Dim lines As Integer = f.ReadInt32()
-                For line As Integer = 0 To lines - 1
-                    Dim internalY As Integer = f.ReadInt32()
-                    Dim internalX As Integer = f.ReadInt32()
-                    For x As Integer = internalX To internalX + internalY - 1
+                Dim runs As Integer = f.ReadInt32()
+                For run As Integer = 0 To runs - 1
+                    Dim runLength As Integer = f.ReadInt32()
+                    Dim startX As Integer = f.ReadInt32()
+                    For x As Integer = startX To startX + runLength - 1
                         pixels.SetPixel(x, y, ColorFromRGB555(f.ReadUInt16()))
                     Next x
-                Next line
+                Next run
             Next y
             pixels.Unlock(True)
 

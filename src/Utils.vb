@@ -8,14 +8,14 @@ Module Utils
     ''' maps bytes above 127 through the system ANSI code page.
     ''' </summary>
     Public Function ReadFixedZString(ByVal r As IO.BinaryReader, ByVal len As Int32) As String
-        Dim pd As Long, s As String, b As Byte
-        pd = r.BaseStream.Position + len
+        Dim endPos As Long, s As String, b As Byte
+        endPos = r.BaseStream.Position + len
         s = ""
         For i As Integer = 0 To len - 1
             b = r.ReadByte
             If b Then s &= Chr(b) Else Exit For
         Next
-        r.BaseStream.Position = pd
+        r.BaseStream.Position = endPos
         Return s
     End Function
 

@@ -13,9 +13,9 @@ Public Class EntityTests
     Sub EntityFileLoadsSavesAndLoadsAgain()
         Dim file As String = WriteEnt()
         Dim ents As New Entities(file)
-        Assert.Equal({GetType(Bulb), GetType(EntityWithMesh), GetType(Zone), GetType(Entity)}, ents.t.Select(Function(e) e.GetType()))
+        Assert.Equal({GetType(Bulb), GetType(EntityWithMesh), GetType(Zone), GetType(Entity)}, ents.Items.Select(Function(e) e.GetType()))
 
-        Dim bulb As Bulb = DirectCast(ents.t(0), Bulb)
+        Dim bulb As Bulb = DirectCast(ents.Items(0), Bulb)
         Assert.Equal("Bulb", bulb.TypeName)
         Assert.Equal(Entity.EType.Bulb, bulb.Type)
         Assert.Equal("BULB.CHM", bulb.CHMName)
@@ -26,13 +26,13 @@ Public Class EntityTests
         Assert.Equal("FLARE", bulb.LensFlareTexture)
         Assert.Equal(20, bulb.Unknown20)
 
-        Assert.Equal("DOOR.CHM", DirectCast(ents.t(1), EntityWithMesh).CHMName)
-        Dim box As Zone.Bound = DirectCast(ents.t(2), Zone).Bounds.Single()
+        Assert.Equal("DOOR.CHM", DirectCast(ents.Items(1), EntityWithMesh).CHMName)
+        Dim box As Zone.Bound = DirectCast(ents.Items(2), Zone).Bounds.Single()
         Assert.Equal("box", box.Name)
         Assert.Equal(New Vector(-200, 0, -1200), box.Min)
         Assert.Equal(New Vector(200, 100, -800), box.Max)
 
-        Dim plain As Entity = ents.t(3)
+        Dim plain As Entity = ents.Items(3)
         Assert.Equal(5, plain.Tag)
         Assert.Equal(New Vector(10, 20, 30), plain.Location)
         Assert.Equal("MANAGER1", plain.LongName2)
@@ -46,11 +46,11 @@ Public Class EntityTests
         Dim saved As String = file & ".saved"
         ents.Save(saved)
         Dim again As New Entities(saved)
-        Assert.Equal(ents.t.Select(Function(e) e.ToString()), again.t.Select(Function(e) e.ToString()))
+        Assert.Equal(ents.Items.Select(Function(e) e.ToString()), again.Items.Select(Function(e) e.ToString()))
         Assert.EndsWith("-1", IO.File.ReadAllText(saved))
         ' A list of no entities is saved as the end mark alone, and loads again.
         Call New Entities().Save(saved)
-        Assert.Empty(New Entities(saved).t)
+        Assert.Empty(New Entities(saved).Items)
     End Sub
 
     <Fact>

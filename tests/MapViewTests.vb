@@ -145,24 +145,24 @@ Public Class MapViewTests
 
                 v.tbEntity.Text = v.tbEntity.Text.Replace("GATE", "EXIT")
                 v.btnApplyEntity.PerformClick()
-                Assert.Equal("EXIT", entities.t(4).LongName2)
-                Assert.IsType(Of EntityWithMesh)(entities.t(4))
+                Assert.Equal("EXIT", entities.Items(4).LongName2)
+                Assert.IsType(Of EntityWithMesh)(entities.Items(4))
 
                 ' Invalid text: the entity stays and a message box tells why.
-                Dim before As Entity = entities.t(4)
+                Dim before As Entity = entities.Items(4)
                 Dim answered As Integer = TestData.Answered
                 v.tbEntity.Text = "; Door" & vbLf & "not a number"
                 v.btnApplyEntity.PerformClick()
-                Assert.Same(before, entities.t(4))
+                Assert.Same(before, entities.Items(4))
                 Assert.Equal(answered + 1, TestData.Answered)
 
                 v.btnSaveEntities.PerformClick()
                 Assert.Equal(original, IO.File.ReadAllText(entFile & ".bak"))
-                Assert.Equal("EXIT", New Entities(entFile).t(4).LongName2)
-                entities.t(4).LongName2 = "LATER"
+                Assert.Equal("EXIT", New Entities(entFile).Items(4).LongName2)
+                entities.Items(4).LongName2 = "LATER"
                 v.btnSaveEntities.PerformClick()
                 Assert.Equal(original, IO.File.ReadAllText(entFile & ".bak"))
-                Assert.Equal("LATER", New Entities(entFile).t(4).LongName2)
+                Assert.Equal("LATER", New Entities(entFile).Items(4).LongName2)
             End Sub)
     End Sub
 End Class

@@ -161,10 +161,10 @@ Class MapFile
             For i As Integer = 0 To Polygons.Length - 1
                 ' iSurf is unsigned, so only the upper bound needs checking. Each surface receives
                 ' its polygon indices in ascending order.
-                Dim tri As Int32 = Polygons(i).iSurf
-                If tri >= Surfaces.Length Then Throw New IO.InvalidDataException()
+                Dim iSurf As Int32 = Polygons(i).iSurf
+                If iSurf >= Surfaces.Length Then Throw New IO.InvalidDataException()
 
-                Surfaces(tri).iPolygons.Add(i)
+                Surfaces(iSurf).iPolygons.Add(i)
             Next
         Finally
             If r IsNot Nothing Then r.Dispose()
