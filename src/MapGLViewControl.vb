@@ -74,7 +74,7 @@ Public Class MapGLViewControl
         For Each asset As PylAsset In texfile.Assets
             ' Asset names are split on dots into flags and the texture index, which keys the
             ' texture dictionary; CInt throws if either is not numeric.
-            Dim bits As String() = asset.Name.Split(New [Char]() {"."c})
+            Dim bits As String() = asset.Name.Split("."c)
             Dim flags As Integer = CInt(bits(0))
             Dim baseIndex As Integer = CInt(bits(1))
             Dim bitmap As Bitmap = asset.ToBitmap()

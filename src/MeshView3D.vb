@@ -263,7 +263,7 @@ Public Class MeshView3D
     UpdateView()
   End Sub
 
-  Private Sub cmbIncludeUntexturedPolys_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbIncludeUntexturedPolys.CheckedChanged
+  Private Sub cbIncludeUntexturedPolys_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbIncludeUntexturedPolys.CheckedChanged
     UpdateView()
   End Sub
 

@@ -167,7 +167,7 @@ Class MapFile
                 Surfaces(iSurf).iPolygons.Add(i)
             Next
         Finally
-            If r IsNot Nothing Then r.Dispose()
+            r.Dispose()
         End Try
     End Sub
 
@@ -284,7 +284,7 @@ Class MapFile
                 w.Write(c.iLastPolyExcl)
             Next c
         Finally
-            If w IsNot Nothing Then w.Dispose()
+            w.Dispose()
         End Try
     End Sub
 End Class
